@@ -30,7 +30,7 @@ namespace Append2Field
 				if (!KWKReg.QLicenseManager.GetInstance.IsCompleted)
 					return;
 
-				this.AddCommandBarControl("Append2Field", "Append2Field", null, false, new CommandHandler(this.OnExecute));
+				this.AddCommandBarControl("Tools/Append2Field", "Append2Field", null, false, new CommandHandler(this.OnExecute));
 			}
 			catch (Exception ex)
 			{
