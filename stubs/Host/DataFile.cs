@@ -44,21 +44,21 @@ namespace Act.Data
                         framework.Companies.Fields.Add(new Act.Framework.ComponentModel.FieldDescriptor(f[1], f[2], Parse(f[3])));
                         break;
                     case "contact":
-                        framework.Contacts.Add(Record(new Contact(), f, null));
+                        framework.Contacts.Add(Record(new Contact(), f));
                         break;
                     case "company":
                         Company company = new Company();
-                        framework.Companies.Add(Record(company, f, company.Contacts));
+                        framework.Companies.Add(Record(company, f));
                         Associate(framework, f, company.Contacts);
                         break;
                     case "group":
                         Group group = new Group();
-                        framework.Groups.Add(Record(group, f, group.Contacts));
+                        framework.Groups.Add(Record(group, f));
                         Associate(framework, f, group.Contacts);
                         break;
                     case "opportunity":
                         Opportunity opportunity = new Opportunity();
-                        framework.Opportunities.Add(Record(opportunity, f, opportunity.Contacts));
+                        framework.Opportunities.Add(Record(opportunity, f));
                         Associate(framework, f, opportunity.Contacts);
                         break;
                     case "activity":
@@ -79,7 +79,7 @@ namespace Act.Data
             return (FieldDataType)Enum.Parse(typeof(FieldDataType), type);
         }
 
-        private static T Record<T>(T record, string[] f, ContactList contacts) where T : MutableEntity
+        private static T Record<T>(T record, string[] f) where T : MutableEntity
         {
             record.Name = f[1];
             foreach (string pair in f.Skip(2))
