@@ -121,10 +121,10 @@ namespace IxreFen.ActPlugin
             AddMenuCommand((string)GetResourceString(352), (string)GetResourceString(498), (Icon)GetDefaultIcon(), false,
                     new CommandHandler(OpenFirstLink), false);
             AddMenuCommand((string)GetResourceString(532), (string)GetResourceString(686), null, false, new CommandHandler(OpenSecondLink), false);
-            // This item carries a separator, splitting the first three links from the fourth in
-            // the menu.
-            AddMenuCommand((string)GetResourceString(708), (string)GetResourceString(832), null, true, new CommandHandler(OpenThirdLink), false);
-            AddMenuCommand((string)GetResourceString(870), (string)GetResourceString(992), null, false, new CommandHandler(OpenFourthLink), false);
+            AddMenuCommand((string)GetResourceString(708), (string)GetResourceString(832), null, false, new CommandHandler(OpenThirdLink), false);
+            // This item carries a separator (drawn before it), splitting the first three links
+            // from the fourth in the menu.
+            AddMenuCommand((string)GetResourceString(870), (string)GetResourceString(992), null, true, new CommandHandler(OpenFourthLink), false);
             AddViewLoadedHandler(_ActApp, new ViewEventHandler(OnViewLoaded));
         }
         private void OnViewLoaded(object sender, ViewEventArgs e)
