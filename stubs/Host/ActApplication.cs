@@ -1,7 +1,8 @@
 // Stand-in for the host's SDK (Act.UI): the host's window, its state, its views and its command
 // registry. The window is a Form; its events are raised by the host's part (the example, a test)
 // through the Raise/Logon/Logoff/ShowView calls. It shows its command bars, a ToolStrip per bar,
-// an item per control and sub-items as drop-downs, so a person can click what a plugin added.
+// an item per control (a separator after one that has it) and sub-items as drop-downs, so a person
+// can click what a plugin added.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -233,8 +234,6 @@ namespace Act.UI
         {
             if (!control.IsVisible)
                 return;
-            if (control.HasSeparator && items.Count > 0)
-                items.Add(new ToolStripSeparator());
             ToolStripItem item;
             if (inMenu || control.SubItems.Length > 0)
             {
@@ -251,6 +250,8 @@ namespace Act.UI
                 item.Click += (s, e) => ClickControl(control);
             item.ToolTipText = control.ToolTipText;
             items.Add(item);
+            if (control.HasSeparator)
+                items.Add(new ToolStripSeparator());
         }
 
         protected override void Dispose(bool disposing)
