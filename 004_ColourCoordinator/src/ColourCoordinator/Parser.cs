@@ -1,4 +1,5 @@
 using System;
+using NoAssociatedContacts;
 
 namespace ColourCoordinator
 {

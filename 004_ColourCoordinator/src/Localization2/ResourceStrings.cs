@@ -5,7 +5,7 @@ namespace Localization2
 {
     partial class ResourceStrings
     {
-        public static Object Strings;
+        public static string Strings;
 
         public ResourceStrings()
         {
@@ -20,7 +20,7 @@ namespace Localization2
         {
             StartRuntime();
             InitializeRuntime();
-            Strings = GetStringResource(0);
+            Strings = (string)GetStringResource(0);
         }
 
         internal static void InitializeRuntime()
