@@ -58,7 +58,7 @@ namespace Tests
         {
             ActApplication refused = Host.Load(new ActPlugin());
             refused.Logon();
-            refused.ShowView(refused.Views.First(v => v is ContactListView));
+            refused.ShowView(refused.Views.First(v => v is Act.UI.Companies.CompanyListView));
             Assert.Empty(refused.Explorer.CommandBarCollection["Contact List"].ControlCollection);
         }
 
@@ -98,8 +98,8 @@ namespace Tests
             Company held = new Company();
             held.Contacts.Add(new Contact());
             app.ActFramework.Companies.Add(held);
-            Assert.Equal(AppInfo.NoOpportunitiesFound, Assert.Single(Click<ContactListView>("btnBarContacts")).Message);
-            Assert.IsType<ContactListView>(app.CurrentView);
+            Assert.Equal(AppInfo.NoOpportunitiesFound, Assert.Single(Click<Act.UI.Companies.CompanyListView>("btnBarContacts")).Message);
+            Assert.IsType<Act.UI.Companies.CompanyListView>(app.CurrentView);
 
             DataReturn unknown = new ActDataService(app.ActFramework).DlcdSearchNonerelated("Account");
             Assert.True(unknown.IsError);
@@ -117,7 +117,7 @@ namespace Tests
                 app.ActFramework.Companies.Add(c);
             // The one not in the framework fails to delete and is not counted.
             app.ApplicationState.CurrentCompanyList = new CompanyList(new[] { a, new Company(), b });
-            List<Seen> seen = Click<ContactListView>("btnBar1", DialogResult.Yes);
+            List<Seen> seen = Click<Act.UI.Companies.CompanyListView>("btnBar1", DialogResult.Yes);
             Assert.Equal(new[] { "Drop 3 companies?", string.Format(AppInfo.DeletedCounts, 2) }, seen.Select(s => s.Message));
             Assert.Same(kept, Assert.Single(app.ActFramework.Companies.GetCompanies()));
             Assert.Same(kept, Assert.Single(app.ApplicationState.CurrentCompanyList));

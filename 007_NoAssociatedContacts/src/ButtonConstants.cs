@@ -20,7 +20,7 @@ namespace NoAssociatedContacts.Properties
         public const string CommandBarToolbar = "/Toolbar/";
 
         public const string ContactView = "Act.UI.Contacts.ContactDetailView";
-        public const string ContactListView = "Act.UI.Contacts.ContactListView";
+        public const string ContactListView = "Act.UI.Companies.CompanyListView";
         public const string GroupView = "Act.UI.Groups.GroupDetailView";
         public const string GroupListView = "Act.UI.Groups.GroupListView";
         public const string OppView = "Act.UI.Opportunities.OpportunityDetailView";

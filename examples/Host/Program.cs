@@ -49,10 +49,23 @@ namespace Host
             };
             app.FormClosing += (s, e) =>
             {
-                app.Logoff();
-                app.CloseUI();
+                Raise(app.Logoff);
+                Raise(app.CloseUI);
             };
             Application.Run(app);
+        }
+
+        /// <summary>An add-in's failure is printed; the window still closes.</summary>
+        private static void Raise(Action raise)
+        {
+            try
+            {
+                raise();
+            }
+            catch (Exception e)
+            {
+                Console.Error.WriteLine(e);
+            }
         }
 
         private static void Fill(ActApplication app, string path)
