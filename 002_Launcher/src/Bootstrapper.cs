@@ -12,7 +12,7 @@ namespace Launcher
         [STAThread]
         static void Main()
         {
-            ServiceHost.kLjw4iIsCLsZtxc4lksN0j();
+            AppBootstrap.Bootstrapper.kLjw4iIsCLsZtxc4lksN0j();
             Application.EnableVisualStyles();
 
             if (ShouldContinue())
@@ -29,7 +29,7 @@ namespace Launcher
 
 
         /// <summary>
-        /// Runs before Main, so ServiceHost.kLjw4iIsCLsZtxc4lksN0j is called here and again at the
+        /// Runs before Main, so AppBootstrap.Bootstrapper.kLjw4iIsCLsZtxc4lksN0j is called here and again at the
         /// top of Main.
         /// </summary>
         [MethodImpl(MethodImplOptions.NoInlining)]
@@ -60,7 +60,7 @@ namespace Launcher
         internal static void InitializeServices()
         {
             
-            ServiceHost.kLjw4iIsCLsZtxc4lksN0j();
+            AppBootstrap.Bootstrapper.kLjw4iIsCLsZtxc4lksN0j();
         }
     }
 }
