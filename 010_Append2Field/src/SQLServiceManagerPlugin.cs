@@ -82,7 +82,7 @@ namespace Append2Field
             {
                 // Exceptions are swallowed so that a missing button cannot interrupt application
                 // shutdown.
-                RemoveMenuButton(GetResourceString(0));
+                RemoveMenuButton(GetResourceString(166));
                 RemoveToolbarButton(GetResourceString(0));
             }
             catch { }
