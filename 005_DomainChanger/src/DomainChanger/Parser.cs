@@ -1,4 +1,5 @@
 using System;
+using NoAssociatedContacts;
 using System.Globalization;
 
 namespace DomainChanger
