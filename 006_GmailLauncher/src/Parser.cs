@@ -1,4 +1,5 @@
 using System;
+using NoAssociatedContacts;
 using System.Text;
 using System.Text.RegularExpressions;
 
