@@ -3,13 +3,22 @@ using System.Windows.Forms;
 namespace ColourCoordinator
 {
     /// <summary>
-    /// Help for FormMain's Apply button: what it does, and a button to close.
+    /// Help for FormMain's Apply button: what it does, and a button to close. The help of the
+    /// other button shows its own title and text the same way.
     /// </summary>
     public class FormHelpUpdateColors : Form
     {
         public FormHelpUpdateColors()
+            : this("Apply", "Apply recolours each activity found that is not cleared and is scheduled for a user with a rule: its banner takes that rule's colour.")
+        {
+        }
+
+        protected FormHelpUpdateColors(string title, string help)
         {
             this.InitializeComponent();
+            this.Name = this.GetType().Name;
+            this.Text = title;
+            this.lblHelp.Text = help;
         }
 
         private void InitializeComponent()
@@ -23,7 +32,6 @@ namespace ColourCoordinator
             this.lblHelp.Location = new System.Drawing.Point(12, 12);
             this.lblHelp.Name = "lblHelp";
             this.lblHelp.Size = new System.Drawing.Size(320, 60);
-            this.lblHelp.Text = "Apply recolours each activity found that is not cleared and is scheduled for a user with a rule: its banner takes that rule's colour.";
             // 
             // btnClose
             // 
@@ -33,7 +41,7 @@ namespace ColourCoordinator
             this.btnClose.Size = new System.Drawing.Size(75, 23);
             this.btnClose.Text = "Close";
             // 
-            // FormHelpUpdateColors
+            // form
             // 
             this.AcceptButton = this.btnClose;
             this.ClientSize = new System.Drawing.Size(344, 115);
@@ -42,9 +50,7 @@ namespace ColourCoordinator
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
-            this.Name = "FormHelpUpdateColors";
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent;
-            this.Text = "Apply";
             this.ResumeLayout(false);
         }
 
