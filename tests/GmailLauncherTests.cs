@@ -1,10 +1,8 @@
 using System;
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Threading;
 using System.Windows.Forms;
 using Act.Framework.Companies;
 using Act.Framework.ComponentModel;
@@ -33,6 +31,8 @@ namespace Tests
                 { 472, typeof(NuPicklistControl).FullName }, { 542, typeof(CompanyPickListControl).FullName },
                 { 786, Folder + "/mail-" }
             });
+            Directory.CreateDirectory(Folder);
+            File.Delete(Path.Combine(Folder, "started.log"));
             app = Host.Load(plugin);
             app.ActFramework.Contacts.Fields.Add(new ContactFieldDescriptor("Phone", "phone", FieldDataType.Phone) { Alias = "Phone" });
             app.ActFramework.Contacts.Fields.Add(new ContactFieldDescriptor("E-mail", "email", FieldDataType.Email) { Alias = "Email" });
@@ -44,25 +44,6 @@ namespace Tests
         public void Dispose()
         {
             app.Dispose();
-        }
-
-        /// <summary>A made-up mail program for the address: a script that leaves a marker when started.</summary>
-        private static string MailProgram(string address)
-        {
-            Directory.CreateDirectory(Folder);
-            string marker = Path.Combine(Folder, address + ".started");
-            File.Delete(marker);
-            string script = Path.Combine(Folder, "mail-" + address);
-            File.WriteAllText(script, "#!/bin/sh\ntouch \"" + marker + "\"\n");
-            Process.Start("chmod", "+x " + script).WaitForExit();
-            return marker;
-        }
-
-        private static bool Started(string marker)
-        {
-            for (int i = 0; i < 50 && !File.Exists(marker); i++)
-                Thread.Sleep(100);
-            return File.Exists(marker);
         }
 
         private List<Button> ShowView<T>() where T : BaseView
@@ -78,7 +59,7 @@ namespace Tests
         {
             app.ApplicationState.CurrentContact = new Contact { Name = "Carol" };
             app.ApplicationState.CurrentContact.Fields["email"] = "carol@example.com";
-            string marker = MailProgram("carol@example.com");
+            Host.Program(Path.Combine(Folder, "mail-carol@example.com"));
 
             Button button = Assert.Single(ShowView<Act.UI.Contacts.ContactDetailView>());
             BasePickListControl field = (BasePickListControl)button.Tag;
@@ -87,7 +68,7 @@ namespace Tests
             Assert.Equal(new System.Drawing.Point(field.Right, field.Top), button.Location);
 
             Assert.Empty(Host.Dialogs(button.PerformClick));
-            Assert.True(Started(marker));
+            Assert.Equal(new[] { "mail-carol@example.com" }, Host.Started(Folder, 1));
         }
 
         [Fact]
@@ -95,16 +76,15 @@ namespace Tests
         {
             app.ApplicationState.CurrentCompany = new Company { Name = "Acme" };
             app.ApplicationState.CurrentCompany.Fields["email"] = "info@acme.example";
-            string marker = MailProgram("info@acme.example");
+            Host.Program(Path.Combine(Folder, "mail-info@acme.example"));
             Button button = Assert.Single(ShowView<Act.UI.Companies.CompanyDetailView>());
             Assert.Empty(Host.Dialogs(button.PerformClick));
-            Assert.True(Started(marker));
+            Assert.Equal(new[] { "mail-info@acme.example" }, Host.Started(Folder, 1));
 
-            File.Delete(marker);
             app.ApplicationState.CurrentCompany.Fields["email"] = "";
             Seen warning = Assert.Single(Host.Dialogs(button.PerformClick));
             Assert.Equal("Invalid Url, or empty ?!E-mail", warning.Message);
-            Assert.False(File.Exists(marker));
+            Assert.Single(Host.Started(Folder, 0));
         }
 
         [Fact]

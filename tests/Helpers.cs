@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -57,6 +58,26 @@ namespace Tests
         {
             string path = Path.Combine(Path.GetDirectoryName(assembly.Location), assembly.GetName().Name + ".strings");
             File.WriteAllLines(path, texts.Select(t => t.Key + "=" + t.Value));
+        }
+
+        /// <summary>
+        /// A made-up program at the path: a script that, when started, adds its own name to
+        /// started.log in its folder.
+        /// </summary>
+        public static string Program(string path)
+        {
+            File.WriteAllText(path, "#!/bin/sh\nbasename \"$0\" >> \"$(dirname \"$0\")/started.log\"\n");
+            Process.Start("chmod", "+x " + path).WaitForExit();
+            return path;
+        }
+
+        /// <summary>The names of the folder's made-up programs started, once as many as expected have (or 10 s).</summary>
+        public static string[] Started(string folder, int count)
+        {
+            string log = Path.Combine(folder, "started.log");
+            for (int i = 0; i < 100 && (!File.Exists(log) || File.ReadAllLines(log).Length < count); i++)
+                System.Threading.Thread.Sleep(100);
+            return File.Exists(log) ? File.ReadAllLines(log).OrderBy(n => n).ToArray() : new string[0];
         }
 
         /// <summary>

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -50,18 +49,7 @@ namespace Tests
 
         private static string Page(string name)
         {
-            string path = Path.Combine(Dir, name);
-            File.WriteAllText(path, "#!/bin/sh\nbasename \"$0\" >> \"" + Log + "\"\n");
-            Process.Start("chmod", "+x " + path).WaitForExit();
-            return path;
-        }
-
-        /// <summary>The names of the pages started, once as many as expected have written (or 10 s).</summary>
-        private static string[] Started(int count)
-        {
-            for (int i = 0; i < 100 && (!File.Exists(Log) || File.ReadAllLines(Log).Length < count); i++)
-                Thread.Sleep(100);
-            return File.Exists(Log) ? File.ReadAllLines(Log).OrderBy(n => n).ToArray() : new string[0];
+            return Host.Program(Path.Combine(Dir, name));
         }
 
         [Fact]
@@ -78,7 +66,7 @@ namespace Tests
             Assert.Equal(new[] { false, false, true, false }, root.SubItems.Select(c => c.HasSeparator));
             foreach (CommandBarControl link in root.SubItems)
                 app.ClickControl(link);
-            Assert.Equal(new[] { "four", "one", "three", "two" }, Started(4));
+            Assert.Equal(new[] { "four", "one", "three", "two" }, Host.Started(Dir, 4));
 
             app.Logoff();
             Assert.Empty(Tools.SubItems);
@@ -112,7 +100,7 @@ namespace Tests
             Assert.All(bars.Cast<CommandBar>().Where(b => b.Type != CommandBarType.Menu && b.Type != CommandBarType.Contact),
                 b => Assert.Empty(b.ControlCollection));
             button.PerformClick();
-            Assert.Equal(new[] { contact.ID.ToString() }, Started(1));
+            Assert.Equal(new[] { contact.ID.ToString() }, Host.Started(Dir, 1));
         }
 
         [Fact]

@@ -1,8 +1,6 @@
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.IO;
 using System.Reflection;
-using System.Threading;
 using Act.UI;
 using Act.UI.Core;
 using Append2Field;
@@ -31,11 +29,8 @@ namespace Tests
         [Fact]
         public void MenuButtonAtLogonStartsTheProgramBesideTheAddIn()
         {
-            string marker = Path.Combine(Folder, "started.marker");
-            string program = Path.Combine(Folder, "fake-launcher.sh");
-            File.Delete(marker);
-            File.WriteAllText(program, "#!/bin/sh\ntouch \"$(dirname \"$0\")/started.marker\"\n");
-            Process.Start("chmod", "+x " + program).WaitForExit();
+            File.Delete(Path.Combine(Folder, "started.log"));
+            Host.Program(Path.Combine(Folder, "fake-launcher.sh"));
             ActApplication app = Load(new SQLServiceManagerPlugin(), "fake-launcher.sh");
 
             app.RaiseLoad();
@@ -47,9 +42,7 @@ namespace Tests
             Assert.Equal("Services", button.Text);
 
             Assert.Empty(Host.Dialogs(() => Assert.True(app.RunCommand("Tools>Services"))));
-            for (int i = 0; i < 50 && !File.Exists(marker); i++)
-                Thread.Sleep(100);
-            Assert.True(File.Exists(marker));
+            Assert.Equal(new[] { "fake-launcher.sh" }, Host.Started(Folder, 1));
         }
 
         [Fact]
