@@ -152,7 +152,6 @@ namespace Act.UI.Core
         public string Text { get; set; }
         public string ToolTipText { get; set; }
         public Icon Icon { get; set; }
-        public Image Image { get; set; }
         public bool HasSeparator { get; set; }
         public bool IsVisible { get; set; } = true;
         public ItemDisplayStyle DisplayStyle { get; set; }
@@ -216,7 +215,6 @@ namespace Act.UI.Core
         public CommandBarButton(string text, string toolTip, EventHandler handler, string command, Image image, Image largeImage)
             : base(text, toolTip, handler, command)
         {
-            Image = image;
         }
 
         public CommandBarButton(string text, string toolTip, EventHandler handler, string command, string category)

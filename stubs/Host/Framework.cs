@@ -146,7 +146,7 @@ namespace Act.Framework
     {
         public IOpportunitySource LookupOpportunities(OpportunityList list)
         {
-            return new OpportunitySource(list);
+            return new OpportunitySource();
         }
     }
 
@@ -394,17 +394,10 @@ namespace Act.Framework.Opportunities
 
     public interface IOpportunitySource
     {
-        OpportunityList Opportunities { get; }
     }
 
     public class OpportunitySource : IOpportunitySource
     {
-        public OpportunitySource(OpportunityList list)
-        {
-            Opportunities = list;
-        }
-
-        public OpportunityList Opportunities { get; }
     }
 
     public class OpportunityManager : RecordManager<Opportunity>
