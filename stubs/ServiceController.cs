@@ -1,7 +1,8 @@
 // Stand-in for the Windows service manager (System.ServiceProcess.ServiceController), whose Mono
 // version throws NotImplementedException on Linux. Only what the launcher (part 002) calls. The
 // services are kept in a plain state file, one "name|display name|status" line each, whose path the
-// SERVICES_STATE environment variable gives; Start and Stop write the new status to it.
+// SERVICES_STATE environment variable gives; Start and Stop write the new status to it, and refuse
+// a service that already has it.
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -46,12 +47,12 @@ namespace System.ServiceProcess
 
         public void Start()
         {
-            Write(ServiceControllerStatus.Running);
+            Write(ServiceControllerStatus.Running, "Cannot start service " + ServiceName + " on computer '.'.");
         }
 
         public void Stop()
         {
-            Write(ServiceControllerStatus.Stopped);
+            Write(ServiceControllerStatus.Stopped, "Cannot stop " + ServiceName + " service on computer '.'.");
         }
 
         public void WaitForStatus(ServiceControllerStatus desiredStatus, TimeSpan timeout)
@@ -65,10 +66,14 @@ namespace System.ServiceProcess
             }
         }
 
-        private void Write(ServiceControllerStatus status)
+        /// <summary>Writes the new status; a service already in it is refused, as Windows does.</summary>
+        private void Write(ServiceControllerStatus status, string refused)
         {
             List<string[]> lines = Read();
-            Find(lines)[2] = status.ToString();
+            string[] line = Find(lines);
+            if (line[2] == status.ToString())
+                throw new InvalidOperationException(refused);
+            line[2] = status.ToString();
             File.WriteAllLines(Environment.GetEnvironmentVariable("SERVICES_STATE"), lines.Select(line => string.Join("|", line)));
         }
 

@@ -26,8 +26,9 @@ namespace Tests
             Host.Call(plugin, "AddCommandBarControl", "Tools/Append2Field", "Append2Field", null, false, execute);
 
             CommandBarControl tools = app.Explorer.CommandBarCollection["BarTop"].ControlCollection["Tools"];
-            Assert.Equal("Append2Field", Assert.Single(tools.SubItems).Text);
-            var seen = Host.Dialogs(() => Assert.True(app.RunCommand("Tools/Append2Field")));
+            CommandBarControl button = Assert.Single(tools.SubItems);
+            Assert.Equal("Append2Field", button.Text);
+            var seen = Host.Dialogs(() => app.ClickControl(button));
             Assert.Equal(typeof(Append2Field.AppendFieldForm), Assert.Single(seen).Type);
         }
     }

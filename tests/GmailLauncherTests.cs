@@ -19,18 +19,19 @@ namespace Tests
     public class GmailLauncherTests : IDisposable
     {
         private static readonly string Folder = Path.Combine(Path.GetTempPath(), "gmail-launches");
+        private static readonly Dictionary<int, string> Texts = new Dictionary<int, string>
+        {
+            { 0, "email" }, { 134, typeof(Act.UI.Contacts.ContactDetailView).FullName },
+            { 50, typeof(Act.UI.Companies.CompanyDetailView).FullName }, { 212, typeof(Act.UI.Groups.GroupDetailView).FullName },
+            { 472, typeof(NuPicklistControl).FullName }, { 542, typeof(CompanyPickListControl).FullName },
+            { 786, Folder + "/mail-" }
+        };
         private readonly GmailLauncher.ActPlugin plugin = new GmailLauncher.ActPlugin();
         private readonly ActApplication app;
 
         public GmailLauncherTests()
         {
-            Host.Strings(typeof(GmailLauncher.ActPlugin).Assembly, new Dictionary<int, string>
-            {
-                { 0, "email" }, { 134, typeof(Act.UI.Contacts.ContactDetailView).FullName },
-                { 50, typeof(Act.UI.Companies.CompanyDetailView).FullName }, { 212, typeof(Act.UI.Groups.GroupDetailView).FullName },
-                { 472, typeof(NuPicklistControl).FullName }, { 542, typeof(CompanyPickListControl).FullName },
-                { 786, Folder + "/mail-" }
-            });
+            Host.Strings(typeof(GmailLauncher.ActPlugin).Assembly, Texts);
             Directory.CreateDirectory(Folder);
             File.Delete(Path.Combine(Folder, "started.log"));
             app = Host.Load(plugin);
@@ -88,9 +89,15 @@ namespace Tests
         }
 
         [Fact]
-        public void GroupViewsGetNoButtons()
+        public void AViewNamedAsTheGroupViewGetsNoButtons()
         {
-            Assert.Empty(ShowView<Act.UI.Groups.GroupDetailView>());
+            // The company view, with its e-mail field, is named as the group view and not as the company view.
+            Host.Strings(typeof(GmailLauncher.ActPlugin).Assembly, new Dictionary<int, string>(Texts)
+            {
+                [212] = typeof(Act.UI.Companies.CompanyDetailView).FullName, [50] = typeof(Act.UI.Groups.GroupDetailView).FullName
+            });
+            app.ApplicationState.CurrentCompany = new Company { Name = "Acme" };
+            Assert.Empty(ShowView<Act.UI.Companies.CompanyDetailView>());
         }
 
         [Fact]
@@ -107,8 +114,10 @@ namespace Tests
         public void ParserRules()
         {
             Assert.Equal("12", Parser.SetRecordValue(12, "ABCDEFGHIJK", 0));
-            Assert.IsType<DateTimeReturn>(Parser.SetRecordValue("x", "ABCDEFGHIJKL", 0));
-            Assert.Equal("ab", Parser.SetRecordValue(" abc", "CHARACTER".Substring(0, 9), 3));
+            DateTimeReturn date = (DateTimeReturn)Parser.SetRecordValue("5/3/2024 2:05:09 PM", "ABCDEFGHIJKL", 0);
+            Assert.True(date.IsValidDateTime);
+            Assert.Equal(new DateTime(2024, 3, 5, 14, 5, 9), date.DateTimeValue);
+            Assert.Equal("ab", Parser.SetRecordValue(" abc", "CHARACTER", 3));
             Assert.Equal(1234.5m, Parser.SetRecordValue("1,234.50", "CURRENCY", 0));
             Assert.Equal(7, Parser.SetRecordValue("7", "NUMBER", 0));
             Assert.Equal(true, Parser.SetRecordValue("t", "YES/NO", 0));
@@ -119,9 +128,6 @@ namespace Tests
             foreach (string no in new[] { "YES", "NO", "0", " Y" })
                 Assert.False(Parser.GetBoolValue(no), no);
 
-            DateTimeReturn date = Parser.GetDateValueExact("5/3/2024 2:05:09 PM");
-            Assert.True(date.IsValidDateTime);
-            Assert.Equal(new DateTime(2024, 3, 5, 14, 5, 9), date.DateTimeValue);
             Assert.False(Parser.GetDateValueExact("5/3/2024 14:05:09").IsValidDateTime);
 
             Assert.Equal("a  b", Parser.CleanInput("\ta\r\nb\n"));

@@ -64,9 +64,13 @@ namespace Tests
             Assert.Equal("Links", root.Text);
             Assert.Equal(new[] { "One", "Two", "Three", "Four" }, root.SubItems.Select(c => c.Text));
             Assert.Equal(new[] { false, false, true, false }, root.SubItems.Select(c => c.HasSeparator));
-            foreach (CommandBarControl link in root.SubItems)
-                app.ClickControl(link);
-            Assert.Equal(new[] { "four", "one", "three", "two" }, Host.Started(Dir, 4));
+            string[] pages = { "one", "two", "three", "four" };
+            for (int i = 0; i < pages.Length; i++)
+            {
+                File.Delete(Log);
+                app.ClickControl(root.SubItems[i]);
+                Assert.Equal(new[] { pages[i] }, Host.Started(Dir, 1));
+            }
 
             app.Logoff();
             Assert.Empty(Tools.SubItems);

@@ -32,6 +32,8 @@ namespace Tests
                 ((Button)form.Controls["buttonStart"]).PerformClick();
                 Assert.Equal("Status: Running", status.Text);
                 Assert.Contains("MSSQL$SALES|SQL Server (SALES)|Running", File.ReadAllLines(state));
+                Seen refused = Assert.Single(Host.Dialogs(((Button)form.Controls["buttonStart"]).PerformClick));
+                Assert.Equal("Cannot start service MSSQL$SALES on computer '.'.", refused.Message);
 
                 ((Button)form.Controls["buttonStop"]).PerformClick();
                 Assert.Equal("Status: Stopped", status.Text);

@@ -59,7 +59,7 @@ namespace Tests
             ActApplication refused = Host.Load(new ActPlugin());
             refused.Logon();
             refused.ShowView(refused.Views.First(v => v is Act.UI.Companies.CompanyListView));
-            Assert.Empty(refused.Explorer.CommandBarCollection["Contact List"].ControlCollection);
+            Assert.Empty(refused.Explorer.CommandBarCollection["Company List"].ControlCollection);
         }
 
         [Fact]

@@ -79,7 +79,7 @@ namespace Act.UI
         }
     }
 
-    /// <summary>Makes every record of a kind the current list.</summary>
+    /// <summary>Makes every record of a kind the current list; a shown list view of that kind shows it.</summary>
     public class UILookupManager
     {
         private readonly ActApplication app;
@@ -92,17 +92,26 @@ namespace Act.UI
         public void LookupAllCompanies()
         {
             app.ApplicationState.CurrentCompanyList = app.ActFramework.Companies.GetCompanies();
+            Refill(typeof(Act.UI.Companies.CompanyListView));
         }
 
         public void LookupAllGroups()
         {
             app.ApplicationState.CurrentGroupList = app.ActFramework.Groups.GetGroups();
+            Refill(typeof(Act.UI.Groups.GroupListView));
         }
 
         public void LookupAllOpportunities()
         {
             OpportunityList all = app.ActFramework.Opportunities.GetOpportunities();
             app.ApplicationState.SetCurrentOpportunityList(all, app.ActFramework.Lookups.LookupOpportunities(all));
+            Refill(typeof(Act.UI.Opportunities.OpportunityListView));
+        }
+
+        private void Refill(Type listView)
+        {
+            if (app.CurrentView != null && app.CurrentView.GetType() == listView)
+                app.CurrentView.Fill(app);
         }
     }
 
