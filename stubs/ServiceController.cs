@@ -70,10 +70,10 @@ namespace System.ServiceProcess
         private void Write(ServiceControllerStatus status, string refused)
         {
             List<string[]> lines = Read();
-            string[] line = Find(lines);
-            if (line[2] == status.ToString())
+            string[] service = Find(lines);
+            if (service[2] == status.ToString())
                 throw new InvalidOperationException(refused);
-            line[2] = status.ToString();
+            service[2] = status.ToString();
             File.WriteAllLines(Environment.GetEnvironmentVariable("SERVICES_STATE"), lines.Select(line => string.Join("|", line)));
         }
 
