@@ -70,6 +70,10 @@ namespace Tests
 
             Assert.Empty(Host.Dialogs(button.PerformClick));
             Assert.Equal(new[] { "mail-carol@example.com" }, Host.Started(Folder, 1));
+
+            BaseView contacts = (BaseView)button.Parent;
+            ShowView<Act.UI.Companies.CompanyDetailView>();
+            Assert.Empty(contacts.Controls.OfType<Button>());
         }
 
         [Fact]

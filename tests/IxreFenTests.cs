@@ -74,6 +74,8 @@ namespace Tests
 
             app.Logoff();
             Assert.Empty(Tools.SubItems);
+            app.ShowView(app.Views.First(v => v.Name == "ContactDetailView"));
+            Assert.Empty(app.Explorer.CommandBarCollection["Contact Detail"].ControlCollection);
         }
 
         [Fact]

@@ -88,8 +88,8 @@ namespace Tests
 
             Assert.Equal(new Size(24, 20), navbar.ImageSizeLarge);
             Assert.Equal(new Size(24, 20), navbar.ImageSizeSmall);
-            Assert.Equal(DefaultableBoolean.True, navbar.Appearance.FontData.Underline);
-            Assert.Equal(DefaultableBoolean.True, navbar.Appearance.FontData.Strikeout);
+            Assert.Equal(DefaultableBoolean.False, navbar.Appearance.FontData.Underline);
+            Assert.Equal(DefaultableBoolean.False, navbar.Appearance.FontData.Strikeout);
             Assert.Equal(new[] { 1m, 24m, 20m }, Settings(app, true, 24, 20, "btnCancel"));
             UltraExplorerBar next = new UltraExplorerBar { Name = "ultraExplorerBar1" };
             Logon(next);

@@ -107,6 +107,8 @@ namespace IxreFen.ActPlugin
         {
             // Only the root command is removed here. Its sub-items are added under it at logon.
             RemoveMenuCommand((string)GetResourceString(0));
+            // The view handler is added again at the next logon.
+            _ActApp.ViewLoaded -= new ViewEventHandler(OnViewLoaded);
         }
         private void OnAfterLogon(object sender, EventArgs e)
         {

@@ -150,25 +150,25 @@ namespace GmailLauncher
             string typeName = e.View.GetType().FullName;
             if (typeName == GetLocalizedString(134))
             {
-                OnActViewLoaded(this.Application, ActView.Contact, false);
+                OnActViewLoaded(this.Application, ActView.Contact, true);
             }
             else if (typeName == GetLocalizedString(212))
             {
-                OnActViewLoaded(this.Application, ActView.Group, false);
+                OnActViewLoaded(this.Application, ActView.Group, true);
             }
             else if (typeName == GetLocalizedString(50))
             {
-                OnActViewLoaded(this.Application, ActView.Company, false);
+                OnActViewLoaded(this.Application, ActView.Company, true);
             }
             else if (typeName == GetLocalizedString(286))
             {
-                OnActViewLoaded(this.Application, ActView.Opportunity, false);
+                OnActViewLoaded(this.Application, ActView.Opportunity, true);
             }
         }
         #endregion
 
         #region " Controls "
-        // adds a launch button beside each email picklist field of the given view
+        // adds a launch button beside each email picklist field of the given view, or removes them when it unloads
         private void OnActViewLoaded(Control control, ActView ActView, bool IsUnloading = false)
         {
             BaseControl = control;
@@ -199,6 +199,14 @@ namespace GmailLauncher
 
             // An empty search ends the method early, before any button list is created.
             if (RemovalControls.Count <= 0) return;
+
+            // Unloading removes the launch buttons beside these fields instead of adding them.
+            if (IsUnloading)
+            {
+                foreach (Control button in GetAll(control, typeof(Button)).Where(b => RemovalControls.Contains(b.Tag as Control)))
+                    button.Parent.Controls.Remove(button);
+                return;
+            }
 
             foreach (var ctrl in RemovalControls)
             {

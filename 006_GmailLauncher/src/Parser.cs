@@ -534,7 +534,7 @@ namespace GmailLauncher
         public static string GetRawPhoneNumber(string valueIn)
         {
             StringBuilder output = new StringBuilder();
-            string valueOut = valueIn;
+            string valueOut = valueIn ?? "";
             for (int i = 0; i < valueOut.Length; i++)
             {
                 char valueIndexInsideLoop

@@ -19,7 +19,7 @@ namespace NoAssociatedContacts
 		}
 
 		/// <summary>
-		/// "Contact" gives the companies, "Group" the groups and "Opportunity" the opportunities
+		/// "Company" gives the companies, "Group" the groups and "Opportunity" the opportunities
 		/// with no associated contact, as a table whose column 0 holds each record's Guid ID. Any
 		/// failure, an unknown kind included, comes back as IsError with its message.
 		/// </summary>
@@ -31,7 +31,7 @@ namespace NoAssociatedContacts
 				IEnumerable<Guid> ids;
 				switch (kind)
 				{
-					case "Contact":
+					case "Company":
 						ids = framework.Companies.GetCompanies().Where(c => c.Contacts.Count == 0).Select(c => c.ID);
 						break;
 					case "Group":

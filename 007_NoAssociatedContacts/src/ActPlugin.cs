@@ -315,7 +315,7 @@ namespace NoAssociatedContacts
         {
             // The argument selects which record type is searched for records with no associated
             // contacts; the same call is used with "Group" and "Opportunity".
-            DataReturn loRt = gSProc.DlcdSearchNonerelated("Contact");
+            DataReturn loRt = gSProc.DlcdSearchNonerelated("Company");
             List<Guid> loDlcdIDs = new List<Guid>();
             // The using block disposes the returned DataTable when the block ends. The IDs are
             // copied into loDlcdIDs first, so they stay usable after the table is disposed.

@@ -611,10 +611,10 @@ namespace NoAssociatedContacts
 
             stringBuild = new StringBuilder();
 
-            checkStringIn = valueIn;
+            checkStringIn = valueIn ?? "";
 
             // Only characters for which char.IsDigit is true are kept, so "(555) 123-4567" becomes
-            // "5551234567"; a null valueIn throws.
+            // "5551234567"; a null valueIn gives "".
             for (int i = 0; i < checkStringIn.Length; i++)
             {
                 var chr = checkStringIn[i]; 

@@ -29,11 +29,11 @@ Partial Public Module General
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Length > 0 Then AddResult(item)
+                    If item.Companies.Length > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Count > 0 Then AddResult(item)
+                    If item.Companies.Count > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
@@ -75,11 +75,11 @@ Partial Public Module General
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Length > 0 Then AddResult(item)
+                    If item.Companies.Length > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Count > 0 Then AddResult(item)
+                    If item.Companies.Count > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
@@ -120,11 +120,11 @@ Partial Public Module General
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Length > 0 Then AddResult(item)
+                    If item.Companies.Length > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Count > 0 Then AddResult(item)
+                    If item.Companies.Count > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
@@ -165,11 +165,11 @@ Partial Public Module General
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Length > 0 Then AddResult(item)
+                    If item.Companies.Length > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Count > 0 Then AddResult(item)
+                    If item.Companies.Count > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
@@ -210,11 +210,11 @@ Partial Public Module General
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Length > 0 Then AddResult(item)
+                    If item.Companies.Length > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try
-                    If item.Companies.Groups.Count > 0 Then AddResult(item)
+                    If item.Companies.Count > 0 Then AddResult(item)
                 Catch
                 End Try
                 Try

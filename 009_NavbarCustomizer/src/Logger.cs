@@ -139,9 +139,8 @@ namespace NavbarCustomizer
 
                 // The file is opened and closed per entry, so each line is flushed before the next
                 // call.
-                var sw = new StreamWriter(LogPath, true);
-                sw.WriteLine(date + message + text);
-                sw.Close();
+                using (var sw = new StreamWriter(LogPath, true))
+                    sw.WriteLine(date + message + text);
             }
             catch
             {

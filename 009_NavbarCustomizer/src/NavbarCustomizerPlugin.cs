@@ -186,8 +186,8 @@ namespace NavbarCustomizer
                     // height.
                     this._mainMenu.ImageSizeLarge = new Size(_config.ImageWidth, _config.ImageHeight);
                     this._mainMenu.ImageSizeSmall = new Size(_config.ImageWidth, _config.ImageHeight);
-                    this._mainMenu.Appearance.FontData.Underline = DefaultableBoolean.True;
-                    this._mainMenu.Appearance.FontData.Strikeout = DefaultableBoolean.True;
+                    this._mainMenu.Appearance.FontData.Underline = DefaultableBoolean.False;
+                    this._mainMenu.Appearance.FontData.Strikeout = DefaultableBoolean.False;
                 }
             }
             catch (Exception e)

@@ -100,11 +100,16 @@ namespace ColourCoordinator
                                             (IActivityFilterCriteria[])null,
                                             (IActivityFilterCriteria[])null, this.dtpDateFrom.Value, this.dtpDateTo.Value);
             // The rule panel is enabled, and the count shown, only when something was found. An
-            // empty result leaves the previous label and panel state as they were.
+            // empty result shows 0 and disables the panel.
             if (this.oActivityList != null && this.oActivityList.Count > 0)
             {
                 this.lblNoOfActivities.Text = this.oActivityList.Count.ToString();
                 this.pnlViewArea.Enabled = true;
+            }
+            else
+            {
+                this.lblNoOfActivities.Text = "0";
+                this.pnlViewArea.Enabled = false;
             }
             this.btnApplyDateRange.Enabled = true;
         }

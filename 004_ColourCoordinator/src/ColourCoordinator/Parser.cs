@@ -367,10 +367,10 @@ namespace ColourCoordinator
     
         public static string GetRawPhoneNumber(string valueIn) 
         {
-            string valueInLocal = valueIn;
+            string valueInLocal = valueIn ?? "";
             System.Text.StringBuilder strRawPhoneNumber = new System.Text.StringBuilder();
             
-            // A null valueIn throws here. Every non-digit, such as "+", spaces or brackets, is
+            // A null valueIn gives "". Every non-digit, such as "+", spaces or brackets, is
             // dropped, so "+44 (0)20" gives "44020".
             for (int i = 0; i < valueInLocal.Length; i++)
             {

@@ -384,7 +384,7 @@ namespace DomainChanger
             // valueIn can come in as anything and should only output the digits of
             // a phoneNumber
             System.Text.StringBuilder outStr = new System.Text.StringBuilder();
-            var strValueInput = valueIn;
+            var strValueInput = valueIn ?? "";
             var strValueIndex = 0;
             while (strValueIndex < strValueInput.Length)
             {
