@@ -3,11 +3,11 @@ Option Compare Text
 Partial Module General
 
     ''' <summary>
-    ''' Rebuilds HOVy20QoWI from frm and the collections reachable from it, and hands each
+    ''' Rebuilds FoundControls from frm and the collections reachable from it, and hands each
     ''' control with non-empty children or items to ReO22JyAwxkEXG. With forceRefresh left at
     ''' its default of True, every call rebuilds.
     ''' </summary>
-    Friend Sub dNFo3XUmXd(ByRef frm As System.Windows.Forms.Form, Optional forceRefresh As Boolean = True)
+    Friend Sub CollectControls(ByRef frm As System.Windows.Forms.Form, Optional forceRefresh As Boolean = True)
         Dim container As Object, refreshNeeded As Boolean
         Dim ctl As Object
 
@@ -15,16 +15,16 @@ Partial Module General
         ' Plain Or (not OrElse) evaluates every operand, so eu72JLcz0sEtacUMgYi(frm) and
         ' frm.Handle run even when forceRefresh is True. Reading Handle creates the window
         ' handle if it does not exist yet.
-        refreshNeeded = NJ6yAIq9TW <> eu72JLcz0sEtacUMgYi(frm) Or forceRefresh Or Not (jI5ydpiHsX.ToInt32() = frm.Handle.ToInt32())
+        refreshNeeded = NJ6yAIq9TW <> eu72JLcz0sEtacUMgYi(frm) Or forceRefresh Or Not (LastFormHandle.ToInt32() = frm.Handle.ToInt32())
         ' With no change and no force, the list from the previous call is kept as it is.
         If Not refreshNeeded Then Exit Sub
         ' A new list replaces the old one, so no control from an earlier window survives a
         ' rebuild.
-        HOVy20QoWI = New ArrayList
+        FoundControls = New ArrayList
         ' Both markers are stored before enumeration starts, so a pass that fails partway
         ' still counts as current for later non-forced calls.
         NJ6yAIq9TW = eu72JLcz0sEtacUMgYi(frm)
-        jI5ydpiHsX = frm.Handle
+        LastFormHandle = frm.Handle
 
         ' Each collection pass has its own Try. A failure in one pass skips only the rest of
         ' that pass, not the passes after it.
@@ -35,7 +35,7 @@ Partial Module General
                 For Each ctl In container.Controls
                     ' The list is empty when this pass starts, so there is no IndexOf check
                     ' here. The later passes check before adding.
-                    HOVy20QoWI.Add(ctl)
+                    FoundControls.Add(ctl)
                     Try
                         ' Each probe sits in its own Try so that a control lacking a member
                         ' only skips that probe. A control can reach ReO22JyAwxkEXG once for
@@ -103,7 +103,7 @@ Partial Module General
                     ' here and in Controls from being listed twice. The cost grows with the
                     ' square of the list size: 200 controls take about 200·199/2 ≈ 19,900
                     ' comparisons.
-                    If Not HOVy20QoWI.IndexOf(ctl) > -1 Then HOVy20QoWI.Add(ctl)
+                    If Not FoundControls.IndexOf(ctl) > -1 Then FoundControls.Add(ctl)
                     Try
                         If ctl.Controls.Count <> 0 Then ReO22JyAwxkEXG(ctl)
                     Catch ex As Exception
@@ -160,7 +160,7 @@ Partial Module General
                 ' This pass follows the same rules as the previous one, over a different
                 ' collection of the form.
                 For Each ctl In CallByName(container, PrVJwGc1g275CfQs7AZ(1520), CallType.Get)
-                    If Not HOVy20QoWI.IndexOf(ctl) > -1 Then HOVy20QoWI.Add(ctl)
+                    If Not FoundControls.IndexOf(ctl) > -1 Then FoundControls.Add(ctl)
                     Try
                         If ctl.Controls.Count <> 0 Then ReO22JyAwxkEXG(ctl)
                     Catch ex As Exception
@@ -215,7 +215,7 @@ Partial Module General
                 ' This pass follows the same rules, over the collection named by
                 ' PrVJwGc1g275CfQs7AZ(41094).
                 For Each ctl In CallByName(container, PrVJwGc1g275CfQs7AZ(41094), CallType.Get)
-                    If Not HOVy20QoWI.IndexOf(ctl) > -1 Then HOVy20QoWI.Add(ctl)
+                    If Not FoundControls.IndexOf(ctl) > -1 Then FoundControls.Add(ctl)
                     Try
                         If ctl.Controls.Count <> 0 Then ReO22JyAwxkEXG(ctl)
                     Catch ex As Exception
@@ -270,7 +270,7 @@ Partial Module General
                 ' This is the last pass. Any control already listed by an earlier pass is
                 ' skipped by the IndexOf check but still probed again.
                 For Each ctl In CallByName(container, PrVJwGc1g275CfQs7AZ(1534), CallType.Get)
-                    If Not HOVy20QoWI.IndexOf(ctl) > -1 Then HOVy20QoWI.Add(ctl)
+                    If Not FoundControls.IndexOf(ctl) > -1 Then FoundControls.Add(ctl)
                     Try
                         If ctl.Controls.Count <> 0 Then ReO22JyAwxkEXG(ctl)
                     Catch ex As Exception
