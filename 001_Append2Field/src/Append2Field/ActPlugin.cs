@@ -59,21 +59,21 @@ namespace Append2Field
 				if ( FindBarControl(strKey) )
 					this.RemoveControl(strKey);
 
-				string val = this.ParseControlKey(strKey);
+				string parentKey = this.ParseControlKey(strKey);
 				
-				object parentKeyed = this.actApp.Explorer.CommandBarCollection["BarTop"].ControlCollection[val];
+				CommandBarControl parent = this.actApp.Explorer.CommandBarCollection["BarTop"].ControlCollection[parentKey];
 
-				CommandBarButton bar = new CommandBarButton(strName, strName, null, strKey, null, null);
-				bar.DisplayStyle = CommandBarControl.ItemDisplayStyle.hIconOnlyAndText;
+				CommandBarButton button = new CommandBarButton(strName, strName, null, strKey, null, null);
+				button.DisplayStyle = CommandBarControl.ItemDisplayStyle.hIconOnlyAndText;
 
 				if (icon != null)
-					bar.Icon = icon;
+					button.Icon = icon;
 
-				bar.HasSeparator = bSeparator;
+				button.HasSeparator = bSeparator;
 				// The command is registered under the same key as the button, so clicking the
 				// button runs this handler.
-				this.actApp.RegisterCommand(strKey, new CommandHandler(method), RegisterType.Global);
-				((CommandBarControl)parentKeyed).AddSubItem(bar);
+				this.actApp.RegisterCommand(strKey, method, RegisterType.Global);
+				parent.AddSubItem(button);
 			}
 			catch
 			{
@@ -98,9 +98,9 @@ namespace Append2Field
 		{
 			// The command is revoked along with the button so the key can be registered again.
 			this.actApp.RevokeCommand(strKey);
-			CommandBarControl refCtrl = (CommandBarControl)this.actApp.Explorer.CommandBarCollection["BarTop"].ControlCollection[strKey];
-			object parentKeyed = this.actApp.Explorer.CommandBarCollection["BarTop"].ControlCollection[this.ParseControlKey(strKey)];
-			((CommandBarControl)parentKeyed).RemoveSubItem(refCtrl);
+			CommandBarControl control = this.actApp.Explorer.CommandBarCollection["BarTop"].ControlCollection[strKey];
+			CommandBarControl parent = this.actApp.Explorer.CommandBarCollection["BarTop"].ControlCollection[this.ParseControlKey(strKey)];
+			parent.RemoveSubItem(control);
 		}
 
 		public void OnUnLoad()
