@@ -162,7 +162,7 @@ namespace IxreFen.ActPlugin
                 var button = new CommandBarButton(text, text, null, command, null, null);
                 SetDisplayStyle(button, CommandBarControl.ItemDisplayStyle.ShowText);
                 SetText(button, text);
-                RegisterCommand2(_ActApp, command, handler, RegisterType.Static);
+                RegisterCommand(_ActApp, command, handler, RegisterType.Static);
                 try
                 {
                     for (int i = 0; (i <= (GetCount(GetCommandBars(GetExplorer(_ActApp))) - 1)); i++)
@@ -289,10 +289,10 @@ namespace IxreFen.ActPlugin
                 SetSeparator(button, hasSeparator);
                 // Registration happens even when addToMenu is false, so the command stays
                 // invocable without a visible item.
-                RegisterCommand2(_ActApp, command, new CommandHandler(handler.Invoke), RegisterType.Static);
+                RegisterCommand(_ActApp, command, handler, RegisterType.Static);
                 if ((addToMenu == true))
                 {
-                    AddSubItem2(parent, button);
+                    AddSubItem(parent, button);
                 }
             }
             catch
@@ -315,7 +315,7 @@ namespace IxreFen.ActPlugin
             // separator sits at index 7, the parent is the first 7 characters. If the command has
             // no separator, LastIndexOf gives -1 and Substring throws, so callers must pass
             // commands that contain it.
-            return (string)Substring2(command, 0, LastIndexOf2(command, GetResourceString(1798)));
+            return (string)Substring(command, 0, LastIndexOf(command, GetResourceString(1798)));
         }
         private void RemoveMenuCommand(string command)
         {
@@ -324,7 +324,7 @@ namespace IxreFen.ActPlugin
             {
                 // The command is revoked before the control is looked up, so its handler is
                 // unregistered even when no control is found.
-                RevokeCommand2(_ActApp, command);
+                RevokeCommand(_ActApp, command);
                 control = (CommandBarControl)GetControlByName(GetControls(GetCommandBarByName(GetCommandBars(GetExplorer(_ActApp)), GetResourceString(1764))), command);
                 if ((control == null))
                 {
@@ -333,7 +333,7 @@ namespace IxreFen.ActPlugin
                 // The control is detached from its parent before its icon and the control itself
                 // are disposed. Disposing while still attached would leave the parent holding a
                 // disposed item.
-                RemoveSubItem2(GetControlByName(GetControls(GetCommandBarByName(GetCommandBars(GetExplorer(_ActApp)), GetResourceString(1764))), GetParentCommand(command)), control);
+                RemoveSubItem(GetControlByName(GetControls(GetCommandBarByName(GetCommandBars(GetExplorer(_ActApp)), GetResourceString(1764))), GetParentCommand(command)), control);
                 object icon = GetIcon(control);
                 if ((icon != null))
                 {
@@ -437,7 +437,7 @@ namespace IxreFen.ActPlugin
         {
             ((CommandBarControl)control).Text = (string)text;
         }
-        internal static bool RegisterCommand2(object app, object command, object handler, RegisterType registerType)
+        internal static bool RegisterCommand(object app, object command, object handler, RegisterType registerType)
         {
             return ((ActApplication)app).RegisterCommand((string)command, (CommandHandler)handler, registerType);
         }
@@ -540,23 +540,23 @@ namespace IxreFen.ActPlugin
         {
             ((CommandBarControl)control).HasSeparator = hasSeparator;
         }
-        internal static void AddSubItem2(object parent, object item)
+        internal static void AddSubItem(object parent, object item)
         {
             ((CommandBarControl)parent).AddSubItem((CommandBarControl)item);
         }
-        internal static int LastIndexOf2(object text, object value)
+        internal static int LastIndexOf(object text, object value)
         {
             return ((string)text).LastIndexOf((string)value);
         }
-        internal static object Substring2(object text, int start, int length)
+        internal static object Substring(object text, int start, int length)
         {
             return ((string)text).Substring(start, length);
         }
-        internal static void RevokeCommand2(object app, object command)
+        internal static void RevokeCommand(object app, object command)
         {
             ((ActApplication)app).RevokeCommand((string)command);
         }
-        internal static void RemoveSubItem2(object parent, object item)
+        internal static void RemoveSubItem(object parent, object item)
         {
             ((CommandBarControl)parent).RemoveSubItem((CommandBarControl)item);
         }
