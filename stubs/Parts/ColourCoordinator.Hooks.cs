@@ -10,7 +10,7 @@ namespace ColourCoordinator
     }
 }
 
-namespace Localization2
+namespace Localization
 {
     partial class ResourceStrings
     {

@@ -22,11 +22,11 @@ namespace ColourCoordinator
         private ActApplication oApp;
         private ActFramework oActFramework;
         private ActivityList oActivityList;
-        private List<string> oActivityListNames;
+        private List<string> oUserNames;
         private Dictionary<string, Act.Framework.Users.User> oUserLookUp;
         private DataTable oDataTable;
-        private Dictionary<string, int> oColourNameCounts;
-        private int TriggerTableUpdate;
+        private Dictionary<string, int> oUserColours;
+        private int UpdatedCount;
 
         public FormMain(ActPlugin actPlugin)
         {
@@ -53,17 +53,17 @@ namespace ColourCoordinator
         /// </summary>
         private void fillCboUsers()
         {
-            oActivityListNames = new List<string>();
+            oUserNames = new List<string>();
             oUserLookUp = new Dictionary<string, Act.Framework.Users.User>();
-            foreach (Act.Framework.Users.User o in this.oActFramework.Users.Users)
+            foreach (Act.Framework.Users.User user in this.oActFramework.Users.Users)
             {
-                if (oUserLookUp.ContainsKey(o.DisplayName))
+                if (oUserLookUp.ContainsKey(user.DisplayName))
                     continue;
-                oActivityListNames.Add(o.DisplayName);
-                oUserLookUp.Add(o.DisplayName, o);
+                oUserNames.Add(user.DisplayName);
+                oUserLookUp.Add(user.DisplayName, user);
             }
-            oActivityListNames.Sort();
-            this.cboUsers.Items.AddRange(oActivityListNames.ToArray());
+            oUserNames.Sort();
+            this.cboUsers.Items.AddRange(oUserNames.ToArray());
             // Index 0 requires at least one user. With an empty user list, this assignment throws.
             this.cboUsers.SelectedIndex = 0;
         }
@@ -96,9 +96,7 @@ namespace ColourCoordinator
         {
             this.btnApplyDateRange.Enabled = false;
             System.Windows.Forms.Application.DoEvents();
-            this.oActivityList = this.oActFramework.Activities.GetActivityList((ActivitySortCriteria)null,
-                                            (IActivityFilterCriteria[])null,
-                                            (IActivityFilterCriteria[])null, this.dtpDateFrom.Value, this.dtpDateTo.Value);
+            this.oActivityList = this.oActFramework.Activities.GetActivityList(null, null, null, this.dtpDateFrom.Value, this.dtpDateTo.Value);
             // The rule panel is enabled, and the count shown, only when something was found. An
             // empty result shows 0 and disables the panel.
             if (this.oActivityList != null && this.oActivityList.Count > 0)
@@ -121,26 +119,26 @@ namespace ColourCoordinator
         /// </summary>
         private void btnApply_Click(object sender, EventArgs e)
         {
-            this.oColourNameCounts = new Dictionary<string, int>();
+            this.oUserColours = new Dictionary<string, int>();
             foreach (DataRow dataRow in this.oDataTable.Rows)
             {
-                string str = (string)dataRow["colname"];
-                int intValue = Parser.GetIntValue(dataRow["count"]);
-                if (!this.oColourNameCounts.ContainsKey(str))
-                    this.oColourNameCounts.Add(str, intValue);
+                string userName = (string)dataRow["colname"];
+                int colour = Parser.GetIntValue(dataRow["count"]);
+                if (!this.oUserColours.ContainsKey(userName))
+                    this.oUserColours.Add(userName, colour);
             }
-            this.TriggerTableUpdate = 0;
+            this.UpdatedCount = 0;
             foreach (Activity activity in this.oActivityList)
             {
                 if (!activity.IsCleared)
                     this.updateBannerColour(activity);
             }
-            if (this.TriggerTableUpdate == 0)
-                System.Windows.Forms.MessageBox.Show(GetLocalizedString(784), Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
-            else if (this.TriggerTableUpdate == 1)
-                System.Windows.Forms.MessageBox.Show(GetLocalizedString(852), Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+            if (this.UpdatedCount == 0)
+                System.Windows.Forms.MessageBox.Show(GetLocalizedString(784), Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+            else if (this.UpdatedCount == 1)
+                System.Windows.Forms.MessageBox.Show(GetLocalizedString(852), Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             else
-                System.Windows.Forms.MessageBox.Show(string.Format("Update complete! {0} items changed.", (object)this.TriggerTableUpdate), Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                System.Windows.Forms.MessageBox.Show(string.Format("Update complete! {0} items changed.", this.UpdatedCount), Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
         }
 
         /// <summary>
@@ -150,14 +148,14 @@ namespace ColourCoordinator
         /// </summary>
         private void updateBannerColour(Activity activity)
         {
-            string scheduledFor = (string)activity.ScheduledFor;
-            if (this.oColourNameCounts.ContainsKey(scheduledFor))
+            string scheduledFor = activity.ScheduledFor;
+            if (this.oUserColours.ContainsKey(scheduledFor))
             {
-                ++this.TriggerTableUpdate;
+                ++this.UpdatedCount;
                 // The rule stores a packed ARGB integer, so alpha is included. For example, opaque
                 // red is stored as -65536 (0xFFFF0000) and comes back opaque here. Fully opaque
                 // colours are always negative.
-                activity.BannerColor = Color.FromArgb(this.oColourNameCounts[scheduledFor]);
+                activity.BannerColor = Color.FromArgb(this.oUserColours[scheduledFor]);
                 activity.Update();
             }
         }
@@ -168,26 +166,26 @@ namespace ColourCoordinator
         /// </summary>
         private void btnUpdateOrganizer_Click(object sender, EventArgs e)
         {
-            this.oColourNameCounts = new Dictionary<string, int>();
+            this.oUserColours = new Dictionary<string, int>();
             foreach (DataRow dataRow in this.oDataTable.Rows)
             {
-                string str = (string)dataRow["colname"];
-                int intValue = Parser.GetIntValue(dataRow["count"]);
-                if (!this.oColourNameCounts.ContainsKey(str))
-                    this.oColourNameCounts.Add(str, intValue);
+                string userName = (string)dataRow["colname"];
+                int colour = Parser.GetIntValue(dataRow["count"]);
+                if (!this.oUserColours.ContainsKey(userName))
+                    this.oUserColours.Add(userName, colour);
             }
-            this.TriggerTableUpdate = 0;
+            this.UpdatedCount = 0;
             foreach (Activity activity in this.oActivityList)
             {
                 if (!activity.IsCleared)
                     this.updateOrganizer(activity);
             }
-            if (this.TriggerTableUpdate == 0)
-                System.Windows.Forms.MessageBox.Show(GetLocalizedString(984), Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
-            else if (this.TriggerTableUpdate == 1)
-                System.Windows.Forms.MessageBox.Show(GetLocalizedString(1060), Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+            if (this.UpdatedCount == 0)
+                System.Windows.Forms.MessageBox.Show(GetLocalizedString(984), Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+            else if (this.UpdatedCount == 1)
+                System.Windows.Forms.MessageBox.Show(GetLocalizedString(1060), Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
             else
-                System.Windows.Forms.MessageBox.Show(string.Format(GetLocalizedString(1130), (object)this.TriggerTableUpdate), Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                System.Windows.Forms.MessageBox.Show(string.Format(GetLocalizedString(1130), this.UpdatedCount), Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
         }
 
         /// <summary>
@@ -211,10 +209,10 @@ namespace ColourCoordinator
                     // updating, throws. The empty catch then skips this activity. The counter is
                     // only incremented after Update returns, so failed activities are not counted.
                     Act.Framework.Users.User user = this.oUserLookUp[userName];
-                    CalendarDelegateGrantor myGrantor = this.oActFramework.CalendarDelegates.GetCalendarDelegateGrantorByAccessorId(user.ID);
-                    activity.Organizer = myGrantor;
+                    CalendarDelegateGrantor grantor = this.oActFramework.CalendarDelegates.GetCalendarDelegateGrantorByAccessorId(user.ID);
+                    activity.Organizer = grantor;
                     activity.Update();
-                    ++this.TriggerTableUpdate;
+                    ++this.UpdatedCount;
                     return;
                 }
             }
@@ -248,20 +246,20 @@ namespace ColourCoordinator
         {
             if (string.IsNullOrEmpty(this.cboUsers.Text))
             {
-                System.Windows.Forms.MessageBox.Show("Please select a user.", Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                System.Windows.Forms.MessageBox.Show("Please select a user.", Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
             }
             else if (string.IsNullOrEmpty(this.txtControlColour.Text))
             {
-                System.Windows.Forms.MessageBox.Show("Please select a colour before attempting to add.", Localization2.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                System.Windows.Forms.MessageBox.Show("Please select a colour before attempting to add.", Localization.ResourceStrings.Strings, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
             }
             else
             {
                 this.btnApply.Enabled = true;
                 this.btnUpdateOrganizer.Enabled = true;
                 DataRow row = this.oDataTable.NewRow();
-                row["colname"] = (object)this.cboUsers.Text;
-                row["count"] = (object)this.txtControlColour.Text;
-                row[GetLocalizedString(760)] = (object)this.txtColourName.Text;
+                row["colname"] = this.cboUsers.Text;
+                row["count"] = this.txtControlColour.Text;
+                row[GetLocalizedString(760)] = this.txtColourName.Text;
                 this.oDataTable.Rows.Add(row);
                 // Clearing the colour text raises TextChanged, which also keeps Add disabled until
                 // a new colour is picked.
@@ -521,7 +519,7 @@ namespace ColourCoordinator
             // btnControlColour
             // 
             this.btnControlColour.BackColor = System.Drawing.Color.White;
-            this.btnControlColour.Image = ColourCoordinator.Properties.Resources.YlNh5Ln0C6();
+            this.btnControlColour.Image = ColourCoordinator.Properties.Resources.ColourPickerImage();
             this.btnControlColour.Location = new System.Drawing.Point(262, 64);
             this.btnControlColour.Name = "btnControlColour";
             this.btnControlColour.Size = new System.Drawing.Size(34, 34);
@@ -580,7 +578,7 @@ namespace ColourCoordinator
             // 
             // pbIcon
             // 
-            this.pbIcon.Image = ColourCoordinator.Properties.Resources.ilWhyLoQIR();
+            this.pbIcon.Image = ColourCoordinator.Properties.Resources.HeaderImage();
             this.pbIcon.Location = new System.Drawing.Point(149, 4);
             this.pbIcon.Name = "pbIcon";
             this.pbIcon.Size = new System.Drawing.Size(35, 40);

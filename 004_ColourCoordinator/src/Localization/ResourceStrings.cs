@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Forms;
 
-namespace Localization2
+namespace Localization
 {
     partial class ResourceStrings
     {

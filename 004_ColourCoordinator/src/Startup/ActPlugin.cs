@@ -53,7 +53,7 @@ namespace ColourCoordinator
         public void OnLoad(Act.UI.ActApplication actApp)
         {
             Application = actApp;
-            Framework = (Act.Framework.ActFramework)Application.ActFramework;
+            Framework = Application.ActFramework;
             Application.AfterLogon += new EventHandler(OnAfterLogon);
             Application.BeforeLogoff += new EventHandler(OnBeforeLogoff);
             Application.ViewLoaded += new Act.UI.ViewEventHandler(OnViewLoaded);
@@ -98,17 +98,17 @@ namespace ColourCoordinator
             {
                 // A failed icon load is reported but not fatal; the button is still added without
                 // an icon.
-                colourButton.Icon = ColourCoordinator.Properties.Resources.y8ohfaeJbq();
+                colourButton.Icon = ColourCoordinator.Properties.Resources.ColourButtonIcon();
             }
             catch (Exception e)
             {
-                MessageBox.Show((IWin32Window)Application, GetText(146) + e.Message, GetText(172));
+                MessageBox.Show(Application, GetText(146) + e.Message, GetText(172));
             }
-            menu = (Act.UI.Core.CommandBarControl)Application.Explorer.CommandBarCollection[GetText(186)].ControlCollection[GetText(220)];
+            menu = Application.Explorer.CommandBarCollection[GetText(186)].ControlCollection[GetText(220)];
             // Only the first matching sub-item is removed; the loop stops after it.
             if (menu.ContainsSubItem(colourButton.Command))
             {
-                items = ((Array)menu.SubItems).GetEnumerator();
+                items = menu.SubItems.GetEnumerator();
                 items.Reset();
                 while (items.MoveNext())
                 {
@@ -127,9 +127,9 @@ namespace ColourCoordinator
         /// </summary>
         private void OnButtonClick(Object o, EventArgs s)
         {
-            FormMain v = new FormMain(this);
-            v.ShowDialog();
-            v.Dispose();
+            FormMain form = new FormMain(this);
+            form.ShowDialog();
+            form.Dispose();
         }
 
         public String ProductName
@@ -154,8 +154,8 @@ namespace ColourCoordinator
                 || s.View.InterfaceDisplayName().IndexOf(GetText(338)) > -1
                 || s.View.InterfaceDisplayName().IndexOf(GetText(352)) > -1)
             {
-                viewBar = (Act.UI.Core.CommandBar)s.View.GetCommandBarCollection()[0];
-                explorerBar = (Act.UI.Core.CommandBar)Application.Explorer.CommandBarCollection[viewBar.Name];
+                viewBar = s.View.GetCommandBarCollection()[0];
+                explorerBar = Application.Explorer.CommandBarCollection[viewBar.Name];
                 // Stays null until a licensed logon has built the button, so views opened before
                 // then get nothing.
                 if (colourButton != null)
@@ -181,8 +181,8 @@ namespace ColourCoordinator
                 || s.View.InterfaceDisplayName().IndexOf(GetText(338)) > -1
                 || s.View.InterfaceDisplayName().IndexOf(GetText(352)) > -1)
             {
-                viewBar = (Act.UI.Core.CommandBar)s.View.GetCommandBarCollection()[0];
-                explorerBar = (Act.UI.Core.CommandBar)Application.Explorer.CommandBarCollection[viewBar.Name];
+                viewBar = s.View.GetCommandBarCollection()[0];
+                explorerBar = Application.Explorer.CommandBarCollection[viewBar.Name];
                 if (colourButton != null)
                 {
                     explorerBar.ControlCollection.Remove(colourButton);

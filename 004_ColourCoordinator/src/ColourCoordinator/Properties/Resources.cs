@@ -5,17 +5,17 @@ namespace ColourCoordinator.Properties
     /// <summary>The menu button's icon and the dialog's images: hidden art, so each is a blank placeholder.</summary>
     internal static class Resources
     {
-        internal static Icon y8ohfaeJbq()
+        internal static Icon ColourButtonIcon()
         {
             return Stubs.BlankArt.Icon();
         }
 
-        internal static Image YlNh5Ln0C6()
+        internal static Image ColourPickerImage()
         {
             return Stubs.BlankArt.Image();
         }
 
-        internal static Image ilWhyLoQIR()
+        internal static Image HeaderImage()
         {
             return Stubs.BlankArt.Image();
         }
