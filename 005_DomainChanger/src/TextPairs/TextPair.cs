@@ -1,15 +1,3 @@
-using System;
-using System.Windows.Forms;
-using System.IO;
-using Microsoft.Win32;
-using System.IO.Pipes;
-using System.Runtime.CompilerServices;
-using System.Drawing.Design;
-using System.IO.Compression;
-using static System.Net.WebRequestMethods;
-using File = System.IO.File;
-using Application = System.Windows.Forms.Application;
-
 namespace TextPairs
 {
     partial class TextPair
@@ -22,9 +10,9 @@ namespace TextPairs
             return text;
         }
 
-        public void SetText(string o)
+        public void SetText(string value)
         {
-            text = o;
+            text = value;
         }
 
         string label;
@@ -34,9 +22,9 @@ namespace TextPairs
             return label;
         }
 
-        public void SetLabel(string o)
+        public void SetLabel(string value)
         {
-            label = o;
+            label = value;
         }
 
         /// <summary>
