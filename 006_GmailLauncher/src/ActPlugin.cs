@@ -23,8 +23,8 @@ namespace GmailLauncher
         internal List<string> FieldNames;
         internal string PrimaryFieldName;
 
-        List<Button> ControlButtonsCollection;
-        List<IExtendedMutableEntityFieldBoundControl> MultipleLinesControlFields;
+        List<Button> LaunchButtons;
+        List<IExtendedMutableEntityFieldBoundControl> EmailFields;
         private ToolTip toolTip;
         private Control BaseControl;
         private ActView CurrentView;
@@ -37,25 +37,23 @@ namespace GmailLauncher
 
 
         // IPlugin Implementations
-        public void OnLoad(ActApplication actAPP)
+        public void OnLoad(ActApplication actApp)
         {
-            this.Application = actAPP;
+            this.Application = actApp;
             // Handlers are attached once when the plugin loads. OnUnLoad does not detach them.
-            this.Application.AfterLogon += new EventHandler(Act_Presence_AfterLogon);
-            this.Application.BeforeLogoff += new EventHandler(Act_Presence_BeforeLogoff);
-            this.Application.ViewLoaded += new ViewEventHandler(Act_Presence_ViewLoaded);
-            this.Application.ViewUnloaded += new ViewEventHandler(Act_Presence_ViewUnloaded);
+            this.Application.AfterLogon += new EventHandler(OnAfterLogon);
+            this.Application.BeforeLogoff += new EventHandler(OnBeforeLogoff);
+            this.Application.ViewLoaded += new ViewEventHandler(OnViewLoaded);
+            this.Application.ViewUnloaded += new ViewEventHandler(OnViewUnloaded);
 
-            // Requires that the application's framework is an ActFramework instance. Otherwise the
-            // cast throws during load.
-            this.ActFramework = (ActFramework)this.Application.ActFramework;
+            this.ActFramework = this.Application.ActFramework;
         }
 
         public void OnUnLoad()
         {
         }
 
-        void Act_Presence_BeforeLogoff(object sender, EventArgs e)
+        void OnBeforeLogoff(object sender, EventArgs e)
         {
         }
 
@@ -103,18 +101,16 @@ namespace GmailLauncher
         #region " Event Handlers "
 
         //after we enter or we come currently within the project
-        private void Act_Presence_AfterLogon(object sender, EventArgs e)
+        private void OnAfterLogon(object sender, EventArgs e)
         {
         }
 
         // when a giving view is loaded
-        private void Act_Presence_ViewLoaded(object sender, ViewEventArgs e)
+        private void OnViewLoaded(object sender, ViewEventArgs e)
         {
             CommandBar[] commandBarCollection = e.View.GetCommandBarCollection();
             // A view with no command bars is ignored before its type is checked.
             if (commandBarCollection == null || commandBarCollection.Length < 1) return;
-            CommandBar bar = commandBarCollection[0];
-            var explorerBar = this.Application.Explorer.CommandBarCollection[bar.Name];
             //Get the type Name from the loaded view
             string typeName = e.View.GetType().FullName;
             // The view is recognised by comparing its full type name with the looked-up strings.
@@ -139,13 +135,11 @@ namespace GmailLauncher
         }
 
         // when a giving view is unloaded
-        void Act_Presence_ViewUnloaded(object sender, ViewEventArgs e)
+        void OnViewUnloaded(object sender, ViewEventArgs e)
         {
 
             CommandBar[] commandBarCollection = e.View.GetCommandBarCollection();
             if (commandBarCollection == null || commandBarCollection.Length < 1) return;
-            CommandBar bar = commandBarCollection[0];
-            var explorerBar = this.Application.Explorer.CommandBarCollection[bar.Name];
             //Get the type Name from the loaded view
             string typeName = e.View.GetType().FullName;
             if (typeName == GetLocalizedString(134))
@@ -169,15 +163,15 @@ namespace GmailLauncher
 
         #region " Controls "
         // adds a launch button beside each email picklist field of the given view, or removes them when it unloads
-        private void OnActViewLoaded(Control control, ActView ActView, bool IsUnloading = false)
+        private void OnActViewLoaded(Control control, ActView view, bool isUnloading = false)
         {
             BaseControl = control;
-            CurrentView = ActView;
+            CurrentView = view;
 
             Type baseView = null;
             // Only the Contact and Company views get buttons. For Group and Opportunity the method
             // returns before anything is collected or changed.
-            switch (ActView)
+            switch (view)
             {
                 case ActView.Contact:
                     baseView = typeof(NuPicklistControl);
@@ -193,22 +187,22 @@ namespace GmailLauncher
 
             // The list is rebuilt on every call, so it only holds the email fields of the view
             // handled most recently.
-            MultipleLinesControlFields = new List<IExtendedMutableEntityFieldBoundControl>();
+            EmailFields = new List<IExtendedMutableEntityFieldBoundControl>();
             // Pick All controls that contains the typeof Email pickist control, in or case NuPickList control
-            List<Control> RemovalControls = GetAll(control, baseView).ToList();
+            List<Control> pickListControls = GetAll(control, baseView).ToList();
 
             // An empty search ends the method early, before any button list is created.
-            if (RemovalControls.Count <= 0) return;
+            if (pickListControls.Count <= 0) return;
 
             // Unloading removes the launch buttons beside these fields instead of adding them.
-            if (IsUnloading)
+            if (isUnloading)
             {
-                foreach (Control button in GetAll(control, typeof(Button)).Where(b => RemovalControls.Contains(b.Tag as Control)))
+                foreach (Control button in GetAll(control, typeof(Button)).Where(b => pickListControls.Contains(b.Tag as Control)))
                     button.Parent.Controls.Remove(button);
                 return;
             }
 
-            foreach (var ctrl in RemovalControls)
+            foreach (var ctrl in pickListControls)
             {
                 IExtendedMutableEntityFieldBoundControl extendedMutableEntityFieldBoundControl = ctrl as IExtendedMutableEntityFieldBoundControl;
                 if (extendedMutableEntityFieldBoundControl == null)
@@ -223,21 +217,21 @@ namespace GmailLauncher
                 // descriptor were already skipped above.
                 if (extendedMutableEntityFieldBoundControl.FieldDescriptor.ACTFieldType == FieldDataType.Email)
                 {
-                    MultipleLinesControlFields.Add(extendedMutableEntityFieldBoundControl);
+                    EmailFields.Add(extendedMutableEntityFieldBoundControl);
                 }
             }
 
-            if (MultipleLinesControlFields.Count <= 0) return;
+            if (EmailFields.Count <= 0) return;
 
             // A new list replaces the previous one, so buttons from earlier views are no longer
             // tracked here.
-            ControlButtonsCollection = new List<Button>();
-            foreach (var item in MultipleLinesControlFields)
+            LaunchButtons = new List<Button>();
+            foreach (var item in EmailFields)
             {
                 // Each button is added to the same parent as its field, so its Location is
                 // measured in that parent's coordinates.
-                var p = (item as BasePickListControl).Parent;
-                p.SuspendLayout();
+                var parent = (item as BasePickListControl).Parent;
+                parent.SuspendLayout();
 
                 Button button = new Button();
 
@@ -245,7 +239,7 @@ namespace GmailLauncher
                 // the same tick can still end up with the same name.
                 button.Name = "button" + DateTime.Now.Ticks.ToString();
                 button.Size = new System.Drawing.Size(24, 24);
-                button.Image = GmailLauncher.Properties.Resources.S06gp4HxD;
+                button.Image = GmailLauncher.Properties.Resources.LaunchButtonImage;
                 // The button sits flush against the right edge of its field and shares its top.
                 // For a field at X=100 that is 200 wide, the button goes at X=300.
                 button.Location = new System.Drawing.Point((item as BasePickListControl).Location.X + (item as BasePickListControl).Size.Width, (item as BasePickListControl).Location.Y);
@@ -257,15 +251,15 @@ namespace GmailLauncher
                 button.Click += new EventHandler(NuEmailLaunch_Click);
                 toolTip.SetToolTip(button, "Launch the default mail client");
 
-                p.Controls.Add(button);
-                p.ResumeLayout();
-                ControlButtonsCollection.Add(button);
-                p.ResumeLayout();
+                parent.Controls.Add(button);
+                parent.ResumeLayout();
+                LaunchButtons.Add(button);
+                parent.ResumeLayout();
             }
 
             // Buttons are brought to the front only after all of them have been added, so later
             // layout of the field's container does not hide them behind the fields.
-            foreach (Button button in ControlButtonsCollection)
+            foreach (Button button in LaunchButtons)
             {
                 button.BringToFront();
             }
@@ -286,41 +280,41 @@ namespace GmailLauncher
         private void NuEmailLaunch_Click(object sender, EventArgs e)
         {
             // Launched control
-            BasePickListControl Control = (BasePickListControl)((Button)sender).Tag;
+            BasePickListControl pickList = (BasePickListControl)((Button)sender).Tag;
 
-            string Url = null;
+            string address = null;
             // Create Mutable Entity
-            MutableEntity MutableEntity = null;
-            string typeName = Control.GetType().FullName;
+            MutableEntity entity = null;
+            string typeName = pickList.GetType().FullName;
             // The control's exact runtime type decides which current record the value is read
-            // from. When no branch matches, Url stays null and the warning is shown.
+            // from. When no branch matches, address stays null and the warning is shown.
             if (typeName == GetLocalizedString(472))
             {
-                MutableEntity = this.Application.ApplicationState.CurrentContact;
-                Url = (string)Parser.GetString(Control.FieldDescriptor.GetValue(MutableEntity));
+                entity = this.Application.ApplicationState.CurrentContact;
+                address = Parser.GetString(pickList.FieldDescriptor.GetValue(entity));
             }
             else if (typeName == GetLocalizedString(542))
             {
-                MutableEntity = this.Application.ApplicationState.CurrentCompany;
-                Url = (string)Parser.GetString(Control.FieldDescriptor.GetValue(MutableEntity));
+                entity = this.Application.ApplicationState.CurrentCompany;
+                address = Parser.GetString(pickList.FieldDescriptor.GetValue(entity));
             }
             else if (typeName == GetLocalizedString(622))
             {
-                MutableEntity = this.Application.ApplicationState.CurrentGroup;
-                Url = (string)Parser.GetString(Control.FieldDescriptor.GetValue(MutableEntity));
+                entity = this.Application.ApplicationState.CurrentGroup;
+                address = Parser.GetString(pickList.FieldDescriptor.GetValue(entity));
             }
             else if (typeName == GetLocalizedString(698))
             {
-                MutableEntity = this.Application.ApplicationState.CurrentOpportunity;
-                Url = (string)Parser.GetString(Control.FieldDescriptor.GetValue(MutableEntity));
+                entity = this.Application.ApplicationState.CurrentOpportunity;
+                address = Parser.GetString(pickList.FieldDescriptor.GetValue(entity));
             }
 
             // Null and empty values both lead to the warning instead of launching the mail
             // service.
-            if (!String.IsNullOrEmpty(Url))
-                Process.Start(GetLocalizedString(786) + Url);
+            if (!String.IsNullOrEmpty(address))
+                Process.Start(GetLocalizedString(786) + address);
             else
-                MessageBox.Show("Invalid Url, or empty ?!" + Control.FieldDescriptor.DisplayName, ActFramework.Product.Name, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                MessageBox.Show("Invalid Url, or empty ?!" + pickList.FieldDescriptor.DisplayName, ActFramework.Product.Name, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
         }
         #endregion
     }
