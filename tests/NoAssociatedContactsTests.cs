@@ -35,7 +35,7 @@ namespace Tests
             });
             app = Host.Load(plugin);
             // Behind the licence check: what gActApp_AfterLogon does once it passes.
-            Field("gSProc").SetValue(plugin, new ActDataService(app.ActFramework));
+            Field("gDataService").SetValue(plugin, new ActDataService(app.ActFramework));
             Host.Call(plugin, "InitButton");
         }
 
@@ -78,7 +78,7 @@ namespace Tests
             app.ActFramework.Opportunities.Add(heldOpp);
             app.ActFramework.Opportunities.Add(lonelyOpp);
 
-            Assert.Empty(Click<ContactDetailView>("btnBarContacts"));
+            Assert.Empty(Click<ContactDetailView>("btnBarCompanies"));
             Assert.IsType<Act.UI.Companies.CompanyListView>(app.CurrentView);
             Assert.Same(alone, Assert.Single(app.ApplicationState.CurrentCompanyList));
             Assert.Empty(app.Explorer.CommandBarCollection["Contact Detail"].ControlCollection);
@@ -98,14 +98,14 @@ namespace Tests
             Company held = new Company();
             held.Contacts.Add(new Contact());
             app.ActFramework.Companies.Add(held);
-            Assert.Equal(AppInfo.NoOpportunitiesFound, Assert.Single(Click<Act.UI.Companies.CompanyListView>("btnBarContacts")).Message);
+            Assert.Equal(AppInfo.NoRecordsFound, Assert.Single(Click<Act.UI.Companies.CompanyListView>("btnBarCompanies")).Message);
             Assert.IsType<Act.UI.Companies.CompanyListView>(app.CurrentView);
 
             DataReturn unknown = new ActDataService(app.ActFramework).DlcdSearchNonerelated("Account");
             Assert.True(unknown.IsError);
             Assert.Contains("Account", unknown.ErrorMessage);
 
-            Field("gSProc").SetValue(plugin, new ActDataService(null));
+            Field("gDataService").SetValue(plugin, new ActDataService(null));
             Assert.StartsWith("Errormessage: ", Assert.Single(Click<GroupListView>("btnBarGroups")).Message);
         }
 
@@ -117,21 +117,21 @@ namespace Tests
                 app.ActFramework.Companies.Add(c);
             // The one not in the framework fails to delete and is not counted.
             app.ApplicationState.CurrentCompanyList = new CompanyList(new[] { a, new Company(), b });
-            List<Seen> seen = Click<Act.UI.Companies.CompanyListView>("btnBar1", DialogResult.Yes);
-            Assert.Equal(new[] { "Drop 3 companies?", string.Format(AppInfo.DeletedCounts, 2) }, seen.Select(s => s.Message));
+            List<Seen> seen = Click<Act.UI.Companies.CompanyListView>("btnDeleteCompanies", DialogResult.Yes);
+            Assert.Equal(new[] { "Drop 3 companies?", string.Format(AppInfo.DeletedCount, 2) }, seen.Select(s => s.Message));
             Assert.Same(kept, Assert.Single(app.ActFramework.Companies.GetCompanies()));
             Assert.Same(kept, Assert.Single(app.ApplicationState.CurrentCompanyList));
 
             app.ActFramework.Groups.Add(new Group());
             app.ApplicationState.CurrentGroupList = app.ActFramework.Groups.GetGroups();
-            Assert.Equal("Drop 1 groups?", Assert.Single(Click<GroupListView>("btnBar2", DialogResult.No)).Message);
+            Assert.Equal("Drop 1 groups?", Assert.Single(Click<GroupListView>("btnDeleteGroups", DialogResult.No)).Message);
             Assert.Equal(1, app.ActFramework.Groups.GetGroups().Count);
-            Assert.Equal(2, Click<GroupListView>("btnBar2", DialogResult.Yes).Count);
+            Assert.Equal(2, Click<GroupListView>("btnDeleteGroups", DialogResult.Yes).Count);
             Assert.Equal(0, app.ActFramework.Groups.GetGroups().Count);
 
             app.ActFramework.Opportunities.Add(new Opportunity());
             app.UILookupManager.LookupAllOpportunities();
-            Assert.Equal(string.Format(AppInfo.DeletedCounts, 1), Click<OpportunityListView>("btnBar3", DialogResult.Yes)[1].Message);
+            Assert.Equal(string.Format(AppInfo.DeletedCount, 1), Click<OpportunityListView>("btnDeleteOpps", DialogResult.Yes)[1].Message);
             Assert.Empty(app.ApplicationState.CurrentOpportunities);
         }
 
@@ -141,7 +141,7 @@ namespace Tests
             CommandBarButton under = new CommandBarButton("Qctl", "Qctl", null, "Qctl", null, null);
             app.Explorer.CommandBarCollection.Add(new CommandBar("Qbar", CommandBarType.Menu));
             app.Explorer.CommandBarCollection["Qbar"].ControlCollection.Add(under);
-            under.AddSubItem(Button("btnBarContacts"));
+            under.AddSubItem(Button("btnBarCompanies"));
             app.Logoff();
             Assert.Empty(under.SubItems);
         }

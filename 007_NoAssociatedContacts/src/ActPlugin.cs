@@ -13,13 +13,13 @@ namespace NoAssociatedContacts
     public class ActPlugin : IPlugin
     {
         private ActApplication gActApp = null;
-        private ActDataService gSProc = null;
+        private ActDataService gDataService = null;
 
         #region Data Members
-        private CommandBarButton btnBar1;
-        private CommandBarButton btnBar2;
-        private CommandBarButton btnBar3;
-        private CommandBarButton btnBarContacts;
+        private CommandBarButton btnDeleteCompanies;
+        private CommandBarButton btnDeleteGroups;
+        private CommandBarButton btnDeleteOpps;
+        private CommandBarButton btnBarCompanies;
         private CommandBarButton btnBarGroups;
         private CommandBarButton btnBarOpps;
         #endregion
@@ -59,7 +59,7 @@ namespace NoAssociatedContacts
         private void gActApp_AfterLogon(Object o, EventArgs s)
         {
             // No buttons are built and no data service is created until the license check has
-            // completed. In that case gSProc and every button field stay null, and the view
+            // completed. In that case gDataService and every button field stay null, and the view
             // handlers add or remove nothing because of their null checks.
             if (QLicenseManager.GetInstance.IsCompleted == false)
             {
@@ -67,58 +67,58 @@ namespace NoAssociatedContacts
             }
 
             // The data service is created here, after logon, because the search handlers call
-            // gSProc and need the framework of the logged-on session.
-            gSProc = new ActDataService(this.gActApp.ActFramework);
+            // gDataService and need the framework of the logged-on session.
+            gDataService = new ActDataService(this.gActApp.ActFramework);
             this.InitButton();
         }
 
 
         private void InitButton()
         {
-            //Contacts 按鈕
-            btnBar1 = new CommandBarButton(BarButtonID.GetBarButtonContact.Name,
-                                                 BarButtonID.GetBarButtonContact.TooltipText,
+            //Delete Companies 按鈕
+            btnDeleteCompanies = new CommandBarButton(BarButtonID.DeleteCompaniesButton.Name,
+                                                 BarButtonID.DeleteCompaniesButton.TooltipText,
                                                  null,
-                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + BarButtonID.GetBarButtonContact.Tool,
+                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + BarButtonID.DeleteCompaniesButton.Tool,
                                                  string.Empty);
 
-            btnBar1.Icon = Properties.Resources.SecondaryButtonIcon;
-            btnBar1.Click += new CommandBarControl.ItemClicked(btnBar1_Click);
+            btnDeleteCompanies.Icon = Properties.Resources.SecondaryButtonIcon;
+            btnDeleteCompanies.Click += new CommandBarControl.ItemClicked(btnDeleteCompanies_Click);
 
             //Delete GQ 按鈕
-            btnBar2 = new CommandBarButton(BarButtonID.GetBarButtonGroup.Name,
-                                                 BarButtonID.GetBarButtonGroup.TooltipText,
+            btnDeleteGroups = new CommandBarButton(BarButtonID.DeleteGroupsButton.Name,
+                                                 BarButtonID.DeleteGroupsButton.TooltipText,
                                                  null,
-                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + BarButtonID.GetBarButtonGroup.Tool,
+                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + BarButtonID.DeleteGroupsButton.Tool,
                                                  string.Empty);
 
-            btnBar2.Icon = Properties.Resources.SecondaryButtonIcon;
-            btnBar2.Click += new CommandBarControl.ItemClicked(btnBar2_Click);
+            btnDeleteGroups.Icon = Properties.Resources.SecondaryButtonIcon;
+            btnDeleteGroups.Click += new CommandBarControl.ItemClicked(btnDeleteGroups_Click);
 
 
             //Delete Opp 按鈕
-            btnBar3 = new CommandBarButton(BarButtonID.GetBarButtonOpp.Name,
-                                                 BarButtonID.GetBarButtonOpp.TooltipText,
+            btnDeleteOpps = new CommandBarButton(BarButtonID.DeleteOppsButton.Name,
+                                                 BarButtonID.DeleteOppsButton.TooltipText,
                                                  null,
-                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + BarButtonID.GetBarButtonOpp.Tool,
+                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + BarButtonID.DeleteOppsButton.Tool,
                                                  string.Empty);
-            btnBar3.Icon = Properties.Resources.SecondaryButtonIcon;
-            btnBar3.Click += new CommandBarControl.ItemClicked(btnBar3_Click);
+            btnDeleteOpps.Icon = Properties.Resources.SecondaryButtonIcon;
+            btnDeleteOpps.Click += new CommandBarControl.ItemClicked(btnDeleteOpps_Click);
 
-            //Search Contacts
-            btnBarContacts = new CommandBarButton(AppInfo.Efilec,
-                                                  AppInfo.Efiletips,
+            //Search Companies
+            btnBarCompanies = new CommandBarButton(AppInfo.CompanyButtonName,
+                                                  AppInfo.CompanyButtonTips,
                                                   null,
                                                   AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + "CmdBtnBar1",
                                                   string.Empty);
 
-            btnBarContacts.Icon = Properties.Resources.PrimaryButtonIcon;
-            btnBarContacts.Click += new CommandBarControl.ItemClicked(btnBarContacts_Click);
+            btnBarCompanies.Icon = Properties.Resources.PrimaryButtonIcon;
+            btnBarCompanies.Click += new CommandBarControl.ItemClicked(btnBarCompanies_Click);
 
 
             //Search Groups
-            btnBarGroups = new CommandBarButton(AppInfo.OppButtonName,
-                                                AppInfo.OppButtonTips,
+            btnBarGroups = new CommandBarButton(AppInfo.GroupButtonName,
+                                                AppInfo.GroupButtonTips,
                                                 null,
                                                 AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + "btnError",
                                                 string.Empty);
@@ -128,7 +128,7 @@ namespace NoAssociatedContacts
 
             //Search Opps
             btnBarOpps = new CommandBarButton(AppInfo.AppName,
-                                                     AppInfo.GQButtonName,
+                                                     AppInfo.OppButtonTips,
                                                      null,
                                                      AppInfo.ButtonURIDomain + BarButtonID.CommandBarToolbar + AppInfo.ButtonToolname + "BtnHelp",
                                                      string.Empty);
@@ -151,74 +151,74 @@ namespace NoAssociatedContacts
 
                 //contact or container view do
                 if (strType == BarButtonID.ContactView ||
-                    strType == BarButtonID.ContactListView)
+                    strType == BarButtonID.CompanyListView)
                 {
-                    CommandBar QOtherGroupCommandBar;
+                    CommandBar QCommandBar;
                     // The first command bar of the view only supplies a name; the button is added
                     // to the Explorer's bar of that name.
-                    var Bar = ((Object[])s.View.GetCommandBarCollection())[0] as CommandBar;
+                    var Bar = s.View.GetCommandBarCollection()[0];
 
-                    QOtherGroupCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
-                    if (btnBarContacts != null)
-                        QOtherGroupCommandBar.ControlCollection.Add(btnBarContacts);
+                    QCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
+                    if (btnBarCompanies != null)
+                        QCommandBar.ControlCollection.Add(btnBarCompanies);
                     // Hiding and then showing the bar again makes it redraw with the newly added
                     // button.
-                    QOtherGroupCommandBar.IsVisible = false;
-                    QOtherGroupCommandBar.IsVisible = true;
+                    QCommandBar.IsVisible = false;
+                    QCommandBar.IsVisible = true;
                 }
                 //Group or container
                 else if (strType == BarButtonID.GroupView ||
                     strType == BarButtonID.GroupListView)
                 {
-                    CommandBar QContactCommandBar;
-                    var Bar = ((Object[])s.View.GetCommandBarCollection())[0] as CommandBar;
-                    QContactCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
+                    CommandBar QCommandBar;
+                    var Bar = s.View.GetCommandBarCollection()[0];
+                    QCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
                     if (btnBarGroups != null)
-                        QContactCommandBar.ControlCollection.Add(btnBarGroups);
-                    QContactCommandBar.IsVisible = false;
-                    QContactCommandBar.IsVisible = true;
+                        QCommandBar.ControlCollection.Add(btnBarGroups);
+                    QCommandBar.IsVisible = false;
+                    QCommandBar.IsVisible = true;
                 }
                 //opp or container
                 else if (strType == BarButtonID.OppView ||
                     strType == BarButtonID.OppListView)
                 {
-                    CommandBar QOtherContactCommandBar;
-                    var Bar = ((Object[])s.View.GetCommandBarCollection())[0] as CommandBar;
-                    QOtherContactCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
+                    CommandBar QCommandBar;
+                    var Bar = s.View.GetCommandBarCollection()[0];
+                    QCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
                     if (btnBarOpps != null)
-                        QOtherContactCommandBar.ControlCollection.Add(btnBarOpps);
-                    QOtherContactCommandBar.IsVisible = false;
-                    QOtherContactCommandBar.IsVisible = true;
+                        QCommandBar.ControlCollection.Add(btnBarOpps);
+                    QCommandBar.IsVisible = false;
+                    QCommandBar.IsVisible = true;
                 }
 
                 //delete buttons on list views
-                if (strType == BarButtonID.ContactListView)
+                if (strType == BarButtonID.CompanyListView)
                 {
                     CommandBar QCommandBar;
-                    var Bar = ((Object[])s.View.GetCommandBarCollection())[0] as CommandBar;
+                    var Bar = s.View.GetCommandBarCollection()[0];
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
-                    if (btnBar1 != null)
-                        QCommandBar.ControlCollection.Add(btnBar1);
+                    if (btnDeleteCompanies != null)
+                        QCommandBar.ControlCollection.Add(btnDeleteCompanies);
                     QCommandBar.IsVisible = false;
                     QCommandBar.IsVisible = true;
                 }
                 else if (strType == BarButtonID.GroupListView)
                 {
                     CommandBar QCommandBar;
-                    var Bar = ((Object[])s.View.GetCommandBarCollection())[0] as CommandBar;
+                    var Bar = s.View.GetCommandBarCollection()[0];
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
-                    if (btnBar2 != null)
-                        QCommandBar.ControlCollection.Add(btnBar2);
+                    if (btnDeleteGroups != null)
+                        QCommandBar.ControlCollection.Add(btnDeleteGroups);
                     QCommandBar.IsVisible = false;
                     QCommandBar.IsVisible = true;
                 }
                 else if (strType == BarButtonID.OppListView)
                 {
                     CommandBar QCommandBar;
-                    var Bar = ((Object[])s.View.GetCommandBarCollection())[0] as CommandBar;
+                    var Bar = s.View.GetCommandBarCollection()[0];
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[Bar.Name];
-                    if (btnBar3 != null)
-                        QCommandBar.ControlCollection.Add(btnBar3);
+                    if (btnDeleteOpps != null)
+                        QCommandBar.ControlCollection.Add(btnDeleteOpps);
                     QCommandBar.IsVisible = false;
                     QCommandBar.IsVisible = true;
                 }
@@ -237,22 +237,22 @@ namespace NoAssociatedContacts
                 // Removal mirrors gActApp_ViewLoaded: the same view types lose the same buttons,
                 // so a button added on load is taken away on unload.
                 if (strType == BarButtonID.ContactView ||
-                    strType == BarButtonID.ContactListView)
+                    strType == BarButtonID.CompanyListView)
                 {
                     CommandBar QCommandBar;
-                    Object[] QMainWindow = (s.View.GetCommandBarCollection() as Object[]);
-                    CommandBar QFirstCommandBar = QMainWindow[0] as CommandBar;
+                    CommandBar[] QViewBars = s.View.GetCommandBarCollection();
+                    CommandBar QFirstCommandBar = QViewBars[0];
 
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[QFirstCommandBar.Name];
-                    if (btnBarContacts != null)
-                        QCommandBar.ControlCollection.Remove(btnBarContacts);
+                    if (btnBarCompanies != null)
+                        QCommandBar.ControlCollection.Remove(btnBarCompanies);
                 }
                 else if (strType == BarButtonID.GroupView ||
                     strType == BarButtonID.GroupListView)
                 {
                     CommandBar QCommandBar;
-                    Object[] QMainWindow = (s.View.GetCommandBarCollection() as Object[]);
-                    CommandBar QFirstCommandBar = QMainWindow[0] as CommandBar;
+                    CommandBar[] QViewBars = s.View.GetCommandBarCollection();
+                    CommandBar QFirstCommandBar = QViewBars[0];
 
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[QFirstCommandBar.Name];
                     if (btnBarGroups != null)
@@ -262,8 +262,8 @@ namespace NoAssociatedContacts
                     strType == BarButtonID.OppListView)
                 {
                     CommandBar QCommandBar;
-                    Object[] QMainWindow = (s.View.GetCommandBarCollection() as Object[]);
-                    CommandBar QFirstCommandBar = QMainWindow[0] as CommandBar;
+                    CommandBar[] QViewBars = s.View.GetCommandBarCollection();
+                    CommandBar QFirstCommandBar = QViewBars[0];
 
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[QFirstCommandBar.Name];
                     if (btnBarOpps != null)
@@ -272,35 +272,35 @@ namespace NoAssociatedContacts
 
                 // This block runs separately from the chain above, so a list view's delete button
                 // is removed as well as its search button.
-                if (strType == BarButtonID.ContactListView)
+                if (strType == BarButtonID.CompanyListView)
                 {
                     CommandBar QCommandBar;
-                    Object[] QMainWindow = (s.View.GetCommandBarCollection() as Object[]);
-                    CommandBar QFirstCommandBar = QMainWindow[0] as CommandBar;
+                    CommandBar[] QViewBars = s.View.GetCommandBarCollection();
+                    CommandBar QFirstCommandBar = QViewBars[0];
 
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[QFirstCommandBar.Name];
-                    if (btnBar1 != null)
-                        QCommandBar.ControlCollection.Remove(btnBar1);
+                    if (btnDeleteCompanies != null)
+                        QCommandBar.ControlCollection.Remove(btnDeleteCompanies);
                 }
                 else if (strType == BarButtonID.GroupListView)
                 {
                     CommandBar QCommandBar;
-                    Object[] QMainWindow = (s.View.GetCommandBarCollection() as Object[]);
-                    CommandBar QFirstCommandBar = QMainWindow[0] as CommandBar;
+                    CommandBar[] QViewBars = s.View.GetCommandBarCollection();
+                    CommandBar QFirstCommandBar = QViewBars[0];
 
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[QFirstCommandBar.Name];
-                    if (btnBar2 != null)
-                        QCommandBar.ControlCollection.Remove(btnBar2);
+                    if (btnDeleteGroups != null)
+                        QCommandBar.ControlCollection.Remove(btnDeleteGroups);
                 }
                 else if (strType == BarButtonID.OppListView)
                 {
                     CommandBar QCommandBar;
-                    Object[] QMainWindow = (s.View.GetCommandBarCollection() as Object[]);
-                    CommandBar QFirstCommandBar = QMainWindow[0] as CommandBar;
+                    CommandBar[] QViewBars = s.View.GetCommandBarCollection();
+                    CommandBar QFirstCommandBar = QViewBars[0];
 
                     QCommandBar = this.gActApp.Explorer.CommandBarCollection[QFirstCommandBar.Name];
-                    if (btnBar3 != null)
-                        QCommandBar.ControlCollection.Remove(btnBar3);
+                    if (btnDeleteOpps != null)
+                        QCommandBar.ControlCollection.Remove(btnDeleteOpps);
                 }
             }
             else
@@ -310,12 +310,12 @@ namespace NoAssociatedContacts
 
         #region CommandBarBtn
 
-        //Contact
-        void btnBarContacts_Click(object o, EventArgs s)
+        //Company
+        void btnBarCompanies_Click(object o, EventArgs s)
         {
             // The argument selects which record type is searched for records with no associated
             // contacts; the same call is used with "Group" and "Opportunity".
-            DataReturn loRt = gSProc.DlcdSearchNonerelated("Company");
+            DataReturn loRt = gDataService.DlcdSearchNonerelated("Company");
             List<Guid> loDlcdIDs = new List<Guid>();
             // The using block disposes the returned DataTable when the block ends. The IDs are
             // copied into loDlcdIDs first, so they stay usable after the table is disposed.
@@ -331,7 +331,7 @@ namespace NoAssociatedContacts
                 // the current list is left unchanged.
                 if (loRt.DataTable.Rows.Count < 1)
                 {
-                    System.Windows.Forms.MessageBox.Show(AppInfo.NoOpportunitiesFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                    System.Windows.Forms.MessageBox.Show(AppInfo.NoRecordsFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                     return;
                 }
 
@@ -355,7 +355,7 @@ namespace NoAssociatedContacts
             }
             else
             {
-                System.Windows.Forms.MessageBox.Show(AppInfo.NoOpportunitiesFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                System.Windows.Forms.MessageBox.Show(AppInfo.NoRecordsFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                 return;
             }
         }
@@ -366,7 +366,7 @@ namespace NoAssociatedContacts
 
         void btnBarGroups_Click(object o, EventArgs s)
         {
-            DataReturn loRt = gSProc.DlcdSearchNonerelated("Group");
+            DataReturn loRt = gDataService.DlcdSearchNonerelated("Group");
             List<Guid> loDlcdIDs = new List<Guid>();
             using (System.Data.DataTable d = loRt.DataTable)
             {
@@ -378,7 +378,7 @@ namespace NoAssociatedContacts
 
                 if (loRt.DataTable.Rows.Count < 1)
                 {
-                    System.Windows.Forms.MessageBox.Show(AppInfo.NoOpportunitiesFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                    System.Windows.Forms.MessageBox.Show(AppInfo.NoRecordsFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                     return;
                 }
 
@@ -396,7 +396,7 @@ namespace NoAssociatedContacts
             }
             else
             {
-                System.Windows.Forms.MessageBox.Show(AppInfo.NoOpportunitiesFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                System.Windows.Forms.MessageBox.Show(AppInfo.NoRecordsFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                 return;
             }
         }
@@ -404,7 +404,7 @@ namespace NoAssociatedContacts
         //Opp
         void btnBarOpps_Click(object o, EventArgs s)
         {
-            DataReturn loRt = gSProc.DlcdSearchNonerelated("Opportunity");
+            DataReturn loRt = gDataService.DlcdSearchNonerelated("Opportunity");
             List<Guid> loDlcdIDs = new List<Guid>();
             using (System.Data.DataTable d = loRt.DataTable)
             {
@@ -416,7 +416,7 @@ namespace NoAssociatedContacts
 
                 if (loRt.DataTable.Rows.Count < 1)
                 {
-                    System.Windows.Forms.MessageBox.Show(AppInfo.NoOpportunitiesFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                    System.Windows.Forms.MessageBox.Show(AppInfo.NoRecordsFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                     return;
                 }
 
@@ -437,7 +437,7 @@ namespace NoAssociatedContacts
             }
             else
             {
-                System.Windows.Forms.MessageBox.Show(AppInfo.NoOpportunitiesFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+                System.Windows.Forms.MessageBox.Show(AppInfo.NoRecordsFound, AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
                 return;
             }
         }
@@ -448,7 +448,7 @@ namespace NoAssociatedContacts
         /// Asks for confirmation, then deletes every company in the current list and reports how
         /// many deletes succeeded.
         /// </summary>
-        void btnBar1_Click(object o, EventArgs s)
+        void btnDeleteCompanies_Click(object o, EventArgs s)
         {
             //Confirm Delete
             Int32 lnCount = 0, i;
@@ -481,14 +481,14 @@ namespace NoAssociatedContacts
                 {
                 }
             }
-            System.Windows.Forms.MessageBox.Show(String.Format(AppInfo.DeletedCounts, lnCount), AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+            System.Windows.Forms.MessageBox.Show(String.Format(AppInfo.DeletedCount, lnCount), AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
             // Replaces the current list with all companies after deleting, so the list view no
             // longer points at the records just removed.
             this.gActApp.UILookupManager.LookupAllCompanies();
         }
 
 
-        void btnBar2_Click(object o, EventArgs s)
+        void btnDeleteGroups_Click(object o, EventArgs s)
         {
             //Confirm Delete
             Int32 lnCount = 0, i;
@@ -514,13 +514,13 @@ namespace NoAssociatedContacts
                 {
                 }
             }
-            System.Windows.Forms.MessageBox.Show(String.Format(AppInfo.DeletedCounts, lnCount), AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+            System.Windows.Forms.MessageBox.Show(String.Format(AppInfo.DeletedCount, lnCount), AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
             // Resets the current list to all groups after deleting.
             this.gActApp.UILookupManager.LookupAllGroups();
         }
 
 
-        void btnBar3_Click(object o, EventArgs s)
+        void btnDeleteOpps_Click(object o, EventArgs s)
         {
             //Confirm Delete
             int lnCount = 0, i;
@@ -549,7 +549,7 @@ namespace NoAssociatedContacts
                 {
                 }
             }
-            System.Windows.Forms.MessageBox.Show(String.Format(AppInfo.DeletedCounts, lnCount), AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
+            System.Windows.Forms.MessageBox.Show(String.Format(AppInfo.DeletedCount, lnCount), AppInfo.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk);
             // Resets the current list to all opportunities after deleting.
             this.gActApp.UILookupManager.LookupAllOpportunities();
         }
@@ -561,7 +561,7 @@ namespace NoAssociatedContacts
         void gActApp_BeforeLogoff(object o, EventArgs s)
         {
             // Only the contacts search button is removed at logoff.
-            this.gActApp.Explorer.CommandBarCollection[CryptoHelper.LoadEncryptedString(2898)].ControlCollection[CryptoHelper.LoadEncryptedString(2932)].RemoveSubItem(btnBarContacts);
+            this.gActApp.Explorer.CommandBarCollection[CryptoHelper.LoadEncryptedString(2898)].ControlCollection[CryptoHelper.LoadEncryptedString(2932)].RemoveSubItem(btnBarCompanies);
         }
     }
 }

@@ -6,12 +6,12 @@ namespace NoAssociatedContacts
     /// </summary>
     public partial class AppInfo
     {
-        public static string Efilec = "Companies without contacts";
-        public static string Efiletips = "Find the companies that have no associated contact";
-        public static string OppButtonName = "Groups without contacts";
-        public static string OppButtonTips = "Find the groups that have no associated contact";
-        public static string GQButtonName = "Find the opportunities that have no associated contact";
-        public static string NoOpportunitiesFound = "No records without an associated contact were found.";
-        public static string DeletedCounts = "{0} record(s) deleted.";
+        public static string CompanyButtonName = "Companies without contacts";
+        public static string CompanyButtonTips = "Find the companies that have no associated contact";
+        public static string GroupButtonName = "Groups without contacts";
+        public static string GroupButtonTips = "Find the groups that have no associated contact";
+        public static string OppButtonTips = "Find the opportunities that have no associated contact";
+        public static string NoRecordsFound = "No records without an associated contact were found.";
+        public static string DeletedCount = "{0} record(s) deleted.";
     }
 }
