@@ -9,7 +9,7 @@ namespace NavbarCustomizer
     public sealed class Logger
     {
         private static String GlobalLogFlag;
-        private static int DateDiff;
+        private static int MaxLogAgeDays;
         private static String AppDataPath;
         private static String LogPath;
 
@@ -19,12 +19,12 @@ namespace NavbarCustomizer
 
         /// <summary>
         /// The fields are set before the instance is built because the constructor reads
-        /// AppDataPath, GlobalLogFlag and DateDiff.
+        /// AppDataPath, GlobalLogFlag and MaxLogAgeDays.
         /// </summary>
         static Logger()
         {
             GlobalLogFlag = GetStringByIndex(280);
-            DateDiff = 48;
+            MaxLogAgeDays = 48;
             AppDataPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + GetStringByIndex(316);
             instance = new Logger();
         }
@@ -42,7 +42,7 @@ namespace NavbarCustomizer
 
                 // One file per calendar day: the name embeds month, day and year without zero
                 // padding, as in "Log_3.7.2024.txt" after the flag prefix.
-                LogPath = AppDataPath + "\\" + this.GetTimeStamp();
+                LogPath = AppDataPath + "\\" + this.GetLogFileName();
 
                 if (!File.Exists(LogPath))
                 {
@@ -56,7 +56,7 @@ namespace NavbarCustomizer
                 }
 
                 File.AppendAllText(LogPath, "/");
-                this.pub_Log(GetStringByIndex(108), LogLevel.INFO);
+                this.WriteLog(GetStringByIndex(108), LogLevel.INFO);
             }
             catch
             {
@@ -82,10 +82,10 @@ namespace NavbarCustomizer
 
                 try
                 {
-                    // Only files older than DateDiff days (48) by creation time are removed; for
+                    // Only files older than MaxLogAgeDays days (48) by creation time are removed; for
                     // example, on the 60th day a file created on day 10 is deleted, one created on
                     // day 15 is kept.
-                    if (DateTime.Now - TimeSpan.FromDays(DateDiff) > creationDate) //Delete logs older than DateDiff days
+                    if (DateTime.Now - TimeSpan.FromDays(MaxLogAgeDays) > creationDate) //Delete logs older than MaxLogAgeDays days
                     {
                         // The case-insensitive prefix check limits deletion to this logger's own
                         // daily files, so other files in the folder are left alone.
@@ -107,7 +107,7 @@ namespace NavbarCustomizer
             return AppDataPath;
         }
 
-        private String GetTimeStamp()
+        private String GetLogFileName()
         {
             String timestamp = "";
             try
@@ -122,7 +122,7 @@ namespace NavbarCustomizer
             return timestamp;
         }
 
-        private void pub_Log(String text, LogLevel level)
+        private void WriteLog(String text, LogLevel level)
         {
             try
             {
@@ -150,30 +150,30 @@ namespace NavbarCustomizer
 
         public void Log(String text)
         {
-            this.pub_Log(text, LogLevel.INFO);
+            this.WriteLog(text, LogLevel.INFO);
         }
 
         public void Log(String text, LogLevel level)
         {
-            this.pub_Log(text, level);
+            this.WriteLog(text, level);
         }
 
         public void LogAndPrompt(String text, LogLevel level, MessageBoxIcon icon)
         {
-            this.pub_Log(text, level);
+            this.WriteLog(text, level);
             // The dialog blocks until dismissed and must run on a thread that may show UI.
             MessageBox.Show(text, GlobalLogFlag, MessageBoxButtons.OK, icon);
         }
 
         public void LogAndPrompt(String text, LogLevel level)
         {
-            this.pub_Log(text, level);
+            this.WriteLog(text, level);
             MessageBox.Show(text, GlobalLogFlag, MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
         public void LogAndPrompt(String text)
         {
-            this.pub_Log(text, LogLevel.INFO);
+            this.WriteLog(text, LogLevel.INFO);
             MessageBox.Show(text, GlobalLogFlag, MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
     }

@@ -18,7 +18,7 @@ namespace NavbarCustomizer
         /// </summary>
         private string _parentMenuName = "Navbar Customizer";
         private ActApplication _actapplication;
-        private UltraExplorerBar _mainMenu;
+        private UltraExplorerBar _explorerBar;
 
         /// <summary>
         /// 加载插件菜单
@@ -29,19 +29,19 @@ namespace NavbarCustomizer
             this._actapplication = actApp;
             // These handlers are hooked once at load. The menu is then built at each logon and
             // removed at each logoff.
-            this._actapplication.AfterLogon += new EventHandler(this.see_AfterLogon);
-            this._actapplication.BeforeLogoff += new EventHandler(this.see_Beforelogoff);
+            this._actapplication.AfterLogon += new EventHandler(this.OnAfterLogon);
+            this._actapplication.BeforeLogoff += new EventHandler(this.OnBeforeLogoff);
         }
 
         /// <summary>
         /// 登录后的回调事件
         /// </summary>
-        private void see_AfterLogon(object o, EventArgs s)
+        private void OnAfterLogon(object o, EventArgs s)
         {
             try
             {
                 //添加插件菜单
-                this.AddMenu(_parentMenuName, "Settings", null, false, delegate(string t) { this.see_ConfigClickImple(t); });
+                this.AddMenu(_parentMenuName, "Settings", null, false, delegate(string t) { this.OnSettingsClick(t); });
                 this.InitPopup();
             }
             catch (Exception e)
@@ -51,7 +51,7 @@ namespace NavbarCustomizer
             }
         }
 
-        private void see_Beforelogoff(object o, EventArgs s)
+        private void OnBeforeLogoff(object o, EventArgs s)
         {
             this.RemoveMenu(_parentMenuName);
         }
@@ -72,7 +72,7 @@ namespace NavbarCustomizer
 
                 // If an entry with this name already exists, for example after a second logon, it
                 // is removed first so the menu never holds it twice.
-                if (this.RestoreParentMenu(parent))
+                if (this.MenuExists(parent))
                 {
                     this.RemoveMenu(parent);
                 }
@@ -91,7 +91,7 @@ namespace NavbarCustomizer
                 _menuItem.HasSeparator = isGroup;
                 // The handler is registered under the parent name, and RemoveMenu revokes it by
                 // that same name, so both must use the same string.
-                this._actapplication.RegisterCommand(parent, new CommandHandler(handler.Invoke), RegisterType.otNormal);
+                this._actapplication.RegisterCommand(parent, handler, RegisterType.otNormal);
                 (_parentMenu as CommandBarControl).AddSubItem(_menuItem);
             }
             catch
@@ -102,7 +102,7 @@ namespace NavbarCustomizer
         /// <summary>
         /// 判断菜单是否存在
         /// </summary>
-        private bool RestoreParentMenu(string name)
+        private bool MenuExists(string name)
         {
             return this._actapplication.Explorer.CommandBarCollection[AppStr.MENU]
                        .ControlCollection[name] != null;
@@ -122,14 +122,14 @@ namespace NavbarCustomizer
         /// <param name="parentName">父菜单名</param>
         private void RemoveMenu(string parentName)
         {
-            CommandBarControl _reomveMenu;
+            CommandBarControl _removeMenu;
 
             _actapplication.RevokeCommand(parentName);
-            _reomveMenu = this._actapplication.Explorer.CommandBarCollection[AppStr.MENU]
+            _removeMenu = this._actapplication.Explorer.CommandBarCollection[AppStr.MENU]
                 .ControlCollection[parentName] as CommandBarControl;
             (this._actapplication.Explorer.CommandBarCollection[AppStr.MENU]
                 .ControlCollection[GetParentMenuName(parentName)] as CommandBarControl)
-                .RemoveSubItem(_reomveMenu);
+                .RemoveSubItem(_removeMenu);
         }
 
         public void OnUnLoad()
@@ -141,7 +141,7 @@ namespace NavbarCustomizer
         /// <summary>
         /// 菜单响应事件
         /// </summary>
-        private void see_ConfigClickImple(string s)
+        private void OnSettingsClick(string s)
         {
             SettingsForm _settingsForm = new SettingsForm();
             try
@@ -171,7 +171,7 @@ namespace NavbarCustomizer
                 // This searches all child controls by name. If none is found, controls[0] throws,
                 // and the catch below logs the error and prompts the user.
                 Control[] controls = this._actapplication.Controls.Find("ultraExplorerBar1", true);
-                _mainMenu = (UltraExplorerBar) controls[0];
+                _explorerBar = (UltraExplorerBar) controls[0];
                 Logger.GetInstance.Log("NavbarCustomizer is not enabled. Set EnableNavbarCustomizer=True in XMLCommands.xml to activate.");
                 object loaded = new ConfigManager().LoadConfig();
                 // If no saved settings load, the defaults are used so the styling still runs.
@@ -184,10 +184,10 @@ namespace NavbarCustomizer
                 {
                     // The large and small image sizes both get the same configured width and
                     // height.
-                    this._mainMenu.ImageSizeLarge = new Size(_config.ImageWidth, _config.ImageHeight);
-                    this._mainMenu.ImageSizeSmall = new Size(_config.ImageWidth, _config.ImageHeight);
-                    this._mainMenu.Appearance.FontData.Underline = DefaultableBoolean.False;
-                    this._mainMenu.Appearance.FontData.Strikeout = DefaultableBoolean.False;
+                    this._explorerBar.ImageSizeLarge = new Size(_config.ImageWidth, _config.ImageHeight);
+                    this._explorerBar.ImageSizeSmall = new Size(_config.ImageWidth, _config.ImageHeight);
+                    this._explorerBar.Appearance.FontData.Underline = DefaultableBoolean.False;
+                    this._explorerBar.Appearance.FontData.Strikeout = DefaultableBoolean.False;
                 }
             }
             catch (Exception e)

@@ -32,26 +32,24 @@ namespace NavbarCustomizer.Forms
         {
             try
             {
-                NavbarCustomizerConfig settings;
                 var configManager = new ConfigManager();
                 NavbarCustomizerConfig config;
 
                 // A null result from LoadConfig falls back to a fresh NavbarCustomizerConfig, so
                 // the controls show its defaults.
-                config = ((NavbarCustomizerConfig)configManager.LoadConfig());
+                config = (NavbarCustomizerConfig)configManager.LoadConfig();
                 if (config == null)
                 {
                     config = new NavbarCustomizerConfig();
                 }
 
-                settings = config;
-                cbEnable.Checked = settings.EnableNavbarCustomizer;
+                cbEnable.Checked = config.EnableNavbarCustomizer;
                 // NumericUpDown throws ArgumentOutOfRangeException for a value outside 0..999999
                 // (e.g. a negative stored width), so a bad config lands in the catch and the
                 // dialog closes.
-                nudImageHeight.Value = (decimal)settings.ImageHeight;
-                nudImageWidth.Value = (decimal)settings.ImageWidth;
-                nudFontSize.Value = (decimal)settings.FontSize;
+                nudImageHeight.Value = config.ImageHeight;
+                nudImageWidth.Value = config.ImageWidth;
+                nudFontSize.Value = config.FontSize;
             }
             catch (Exception ex)
             {
