@@ -106,10 +106,10 @@ namespace Append2Field
                 {
                     RemoveToolbarButton(commandName);
                 }
-                CommandBarControl items = (CommandBarControl)actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
+                CommandBarControl parent = actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
                                    .ControlCollection[GetParentName(commandName)];
 
-                CommandBarButton button = new CommandBarButton(caption, caption, (EventHandler)null, commandName, (Image)null, (Image)null);
+                CommandBarButton button = new CommandBarButton(caption, caption, null, commandName, null, null);
                 button.DisplayStyle = CommandBarControl.ItemDisplayStyle.IconAndText;
 
                 if (icon != null)
@@ -121,10 +121,10 @@ namespace Append2Field
 
                 // The command is registered before the button is attached, so the button's command
                 // name resolves to the handler once it is visible.
-                actApplication.RegisterCommand(commandName, new CommandHandler(handler.Invoke), RegisterType.none);
+                actApplication.RegisterCommand(commandName, handler, RegisterType.none);
                 // Any exception here, including a missing parent, is swallowed, so the toolbar
                 // button is simply not added.
-                items.AddSubItem(button);
+                parent.AddSubItem(button);
             }
             catch { }
         }
@@ -137,10 +137,10 @@ namespace Append2Field
                 {
                     RemoveMenuButton(commandName);
                 }
-                CommandBarControl items = (CommandBarControl)actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
+                CommandBarControl parent = actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
                                    .ControlCollection[GetParentName(commandName)];
 
-                CommandBarButton button = new CommandBarButton(caption, caption, (EventHandler)null, commandName, (Image)null, (Image)null);
+                CommandBarButton button = new CommandBarButton(caption, caption, null, commandName, null, null);
                 button.DisplayStyle = CommandBarControl.ItemDisplayStyle.IconAndText;
 
                 if (icon != null)
@@ -150,31 +150,31 @@ namespace Append2Field
 
                 button.HasSeparator = hasSeparator;
 
-                actApplication.RegisterCommand(commandName, new CommandHandler(handler.Invoke), RegisterType.none);
+                actApplication.RegisterCommand(commandName, handler, RegisterType.none);
                 // Unlike the toolbar path, a failure here is shown to the user.
-                items.AddSubItem(button);
+                parent.AddSubItem(button);
             }
-            catch (Exception caughtException)
+            catch (Exception ex)
             {
-                MessageBox.Show(caughtException.ToString());
+                MessageBox.Show(ex.ToString());
             }
         }
 
         private bool ToolbarButtonExists(string commandName)
         {
-            object toolbar = actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
+            object control = actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
                                .ControlCollection[commandName];
 
             // A null lookup result means no control with that name exists under the bar.
-            return toolbar != null;
+            return control != null;
         }
 
         private bool MenuButtonExists(string commandName)
         {
-            object toolbar = actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
+            object control = actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
                                .ControlCollection[commandName];
 
-            return toolbar != null;
+            return control != null;
         }
 
         private string GetParentName(string commandName)
@@ -187,26 +187,26 @@ namespace Append2Field
 
         private void RemoveMenuButton(string commandName)
         {
-            CommandBarControl oToolbar = null;
+            CommandBarControl control = null;
 
             // The command is revoked before its control is detached from the parent found by
             // GetParentName.
             actApplication.RevokeCommand(commandName);
-            oToolbar = (CommandBarControl)actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
+            control = actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
                                .ControlCollection[commandName];
-            ((CommandBarControl)actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
-                          .ControlCollection[GetParentName(commandName)]).RemoveSubItem(oToolbar);
+            actApplication.Explorer.CommandBarCollection[GetResourceString(396)]
+                          .ControlCollection[GetParentName(commandName)].RemoveSubItem(control);
         }
 
         private void RemoveToolbarButton(string commandName)
         {
-            CommandBarControl oToolbar = null;
+            CommandBarControl control = null;
 
             actApplication.RevokeCommand(commandName);
-            oToolbar = (CommandBarControl)actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
+            control = actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
                                .ControlCollection[commandName];
-            ((CommandBarControl)actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
-                          .ControlCollection[GetParentName(commandName)]).RemoveSubItem(oToolbar);
+            actApplication.Explorer.CommandBarCollection[GetResourceString(356)]
+                          .ControlCollection[GetParentName(commandName)].RemoveSubItem(control);
         }
 
         public void OnUnLoad()
